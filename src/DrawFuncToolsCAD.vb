@@ -1751,7 +1751,7 @@ Namespace TORTERIO.CBox
                                     For Each wItmStr As String In DFCfg.DrawFuncNodes
                                         Dim wDeserialized As DrawFuncNode = DrawFuncNode.getDeSerialized(wItmStr)
                                         wDeserialized.NodeFullPath = wNmf & DestTree.PathSeparator & wDeserialized.NodeFullPath
-                                        wDeserialized.addNodeToTree(DestTree)
+                                        wDeserialized.addNodeToTree(DestTree, Nothing)
                                     Next
                                 End If
 

@@ -5,9 +5,7 @@ Imports Teigha.GraphicsInterface
 Imports Teigha.Runtime
 Imports Teigha.Geometry
 Imports System.Runtime.InteropServices
-Imports DocumentFormat.OpenXml
 Imports DocumentFormat.OpenXml.Packaging
-Imports DocumentFormat.OpenXml.Spreadsheet
 Imports Bricscad.ApplicationServices
 Imports Bricscad.EditorInput
 Imports Bricscad.Runtime
@@ -24,7 +22,6 @@ Imports CBoxToolsCAD = CBox_CAD1.CBoxToolsCAD
 Imports DrawFuncBase = CBox_BASE.DrawFuncBase
 Imports DrawFuncToolsBASE = CBox_BASE.DrawFuncToolsBASE
 Imports DrawFuncToolsCAD = CBox_CAD1.DrawFuncToolsCAD
-Imports myDrawFuncType = TORTERIO.CBox.UC_CBoxMain.myDrawFuncType
 #End Region
 
 Namespace TORTERIO.CBox

@@ -1,0 +1,168 @@
+' STAND-IN of the CAD program's host (not the real CAD program): loads a plug-in, registers its
+' commands and runs typed lines as commands, the way the CAD program's command line does.
+Imports System.Collections.Concurrent
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+
+Imports Bricscad.ApplicationServices
+Imports Teigha.DatabaseServices
+Imports Teigha.Runtime
+
+Namespace StandIn
+    Public Class CadHost
+        Inherits MarshalByRefObject
+
+        Friend Shared ReadOnly Queue As New Queue(Of String)
+        Friend Shared RunningCommand As String = ""
+        Private Shared ReadOnly pPending As New Queue(Of String)
+        Private Shared ReadOnly pTyped As New BlockingCollection(Of String)
+        Private Shared ReadOnly pCommands As New Dictionary(Of String, MethodInfo)(StringComparer.OrdinalIgnoreCase)
+        Private Shared ReadOnly pApps As New List(Of IExtensionApplication)
+
+        Friend Shared Sub Write(message As String)
+            Console.Write(message.Replace(vbCrLf, vbLf).Replace(vbLf, Environment.NewLine))
+        End Sub
+
+        ''' <summary>Loads the plug-in, then runs typed lines until the end of input.</summary>
+        Public Sub Run(pluginPath As String, drawingPath As String)
+            Dim db As New Database(False, True)
+            Dim docName As String = "Drawing1.dwg"
+            If Not String.IsNullOrEmpty(drawingPath) Then
+                db.ReadDwgFile(drawingPath, FileOpenMode.OpenForReadAndAllShare, True, Nothing)
+                docName = db.Filename
+            End If
+            Application.DocumentManager.MdiActiveDocument = New Document(db, docName)
+
+            Dim reader As New Thread(Sub()
+                                         Dim line As String = Console.ReadLine()
+                                         While line IsNot Nothing
+                                             pTyped.Add(line)
+                                             line = Console.ReadLine()
+                                         End While
+                                         pTyped.CompleteAdding()
+                                     End Sub) With {.IsBackground = True}
+            reader.Start()
+
+            Dim asm As Assembly = Assembly.LoadFrom(pluginPath)
+            For Each t As Type In asm.GetTypes
+                For Each m As MethodInfo In t.GetMethods(BindingFlags.Public Or BindingFlags.Static)
+                    For Each attr As CommandMethodAttribute In m.GetCustomAttributes(GetType(CommandMethodAttribute), False)
+                        pCommands(attr.GlobalName) = m
+                    Next
+                Next
+            Next
+            Write("Loading " & pluginPath & vbLf)
+            For Each t As Type In asm.GetTypes.Where(Function(x) GetType(IExtensionApplication).IsAssignableFrom(x) AndAlso Not x.IsAbstract)
+                Try
+                    Dim app As IExtensionApplication = DirectCast(Activator.CreateInstance(t), IExtensionApplication)
+                    pApps.Add(app)
+                    app.Initialize()
+                Catch ex As System.Exception
+                    Write(vbLf & "Failed to load '" & pluginPath & "': " & ex.Message & vbLf)
+                End Try
+            Next
+
+            Do
+                Write(vbLf & "Command: ")
+                Dim line As String = ReadTyped(True)
+                If line Is Nothing Then Exit Do
+                Write(line & vbLf)
+                RunMacro(line)
+            Loop
+
+            Write(vbLf & "Quit" & vbLf)
+            Application.RaiseBeginQuit()
+            For Each app As IExtensionApplication In pApps
+                app.Terminate()
+            Next
+        End Sub
+
+        ''' <summary>The next answer for a prompt: the rest of a queued macro first, then a typed line.</summary>
+        Friend Shared Function ReadInput() As String
+            If pPending.Count > 0 Then
+                Dim answer As String = pPending.Dequeue
+                Write(answer & vbLf)
+                Return answer
+            End If
+            Dim line As String = ReadTyped(False)
+            If line IsNot Nothing Then Write(line & vbLf)
+            Return line
+        End Function
+
+        ''' <summary>Waits for a typed line while the windows stay responsive; Nothing at the end of input.</summary>
+        Private Shared Function ReadTyped(atCommandPrompt As Boolean) As String
+            Dim line As String = Nothing
+            Do
+                If pTyped.TryTake(line, 20) Then Return line
+                If pTyped.IsCompleted Then Return Nothing
+                System.Windows.Forms.Application.DoEvents()
+                If atCommandPrompt Then RunQueued()
+            Loop
+        End Function
+
+        ''' <summary>
+        ''' Runs a command line: a registered command with the rest as its answers (";", a line end
+        ''' and a space outside quotes are Enter), the runner's SELECT, or else echoes it as executed.
+        ''' </summary>
+        Private Shared Sub RunMacro(macro As String)
+            Dim text As String = macro.TrimStart
+            Dim cut As Integer = text.IndexOfAny({" "c, ";"c, vbCr(0), vbLf(0)})
+            Dim name As String = If(cut < 0, text, text.Substring(0, cut)).TrimStart("_"c, "."c, "-"c)
+            Dim rest As String = If(cut < 0, "", text.Substring(cut + 1))
+            If name.Equals("SELECT", StringComparison.OrdinalIgnoreCase) Then
+                Application.DocumentManager.MdiActiveDocument.Editor.SetImpliedSelection(rest)
+            ElseIf pCommands.ContainsKey(name) Then
+                pPending.Clear()
+                For Each answer As String In SplitAnswers(rest.TrimEnd(vbCr(0), vbLf(0), ";"c))
+                    pPending.Enqueue(answer)
+                Next
+                RunningCommand = name
+                Try
+                    pCommands(name).Invoke(Nothing, Nothing)
+                Catch ex As TargetInvocationException
+                    Write(vbLf & "Exception in command " & name & ": " & ex.InnerException.ToString & vbLf)
+                Finally
+                    RunningCommand = ""
+                    pPending.Clear()
+                End Try
+                Application.DocumentManager.MdiActiveDocument.RaiseCommandEnded(name)
+            ElseIf text.Trim.Length > 0 Then
+                Write(vbLf & "Executed: " & text.Replace(vbCr, "\r").Replace(vbLf, "\n") & vbLf)
+            End If
+            RunQueued()
+        End Sub
+
+        Private Shared Function SplitAnswers(rest As String) As List(Of String)
+            Dim answers As New List(Of String)
+            If rest.Length = 0 Then Return answers
+            Dim current As String = ""
+            Dim inQuotes As Boolean = False
+            For Each c As Char In rest
+                If c = """"c Then inQuotes = Not inQuotes
+                If c = ";"c OrElse c = vbCr(0) OrElse c = vbLf(0) OrElse (c = " "c AndAlso Not inQuotes) Then
+                    answers.Add(current)
+                    current = ""
+                Else
+                    current &= c
+                End If
+            Next
+            answers.Add(current)
+            Return answers
+        End Function
+
+        ''' <summary>Runs what SendStringToExecute queued; with the queue empty the drawing is quiescent and idle.</summary>
+        Private Shared Sub RunQueued()
+            If RunningCommand.Length > 0 Then Return
+            For round As Integer = 1 To 1000
+                If Queue.Count > 0 Then
+                    RunMacro(Queue.Dequeue)
+                    Return
+                End If
+                Application.DocumentManager.MdiActiveDocument.Editor.RaiseQuiescent()
+                Application.RaiseIdle()
+                If Queue.Count = 0 Then Return
+            Next
+        End Sub
+    End Class
+End Namespace
