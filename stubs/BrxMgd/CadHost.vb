@@ -1,10 +1,8 @@
 ' STAND-IN of the CAD program's host (not the real CAD program): loads a plug-in, registers its
 ' commands and runs typed lines as commands, the way the CAD program's command line does.
 Imports System.Collections.Concurrent
-Imports System.IO
 Imports System.Reflection
 Imports System.Threading
-
 Imports Bricscad.ApplicationServices
 Imports Teigha.DatabaseServices
 Imports Teigha.Runtime
@@ -19,6 +17,7 @@ Namespace StandIn
         Private Shared ReadOnly pTyped As New BlockingCollection(Of String)
         Private Shared ReadOnly pCommands As New Dictionary(Of String, MethodInfo)(StringComparer.OrdinalIgnoreCase)
         Private Shared ReadOnly pApps As New List(Of IExtensionApplication)
+        Private Shared pInteractive As Boolean = False
 
         Friend Shared Sub Write(message As String)
             Console.Write(message.Replace(vbCrLf, vbLf).Replace(vbLf, Environment.NewLine))
@@ -26,14 +25,8 @@ Namespace StandIn
 
         ''' <summary>Loads the plug-in, then runs typed lines until the end of input.</summary>
         Public Sub Run(pluginPath As String, drawingPath As String)
-            Dim db As New Database(False, True)
-            Dim docName As String = "Drawing1.dwg"
-            If Not String.IsNullOrEmpty(drawingPath) Then
-                db.ReadDwgFile(drawingPath, FileOpenMode.OpenForReadAndAllShare, True, Nothing)
-                docName = db.Filename
-            End If
-            Application.DocumentManager.MdiActiveDocument = New Document(db, docName)
-
+            OpenDocument(drawingPath)
+            pInteractive = True
             Dim reader As New Thread(Sub()
                                          Dim line As String = Console.ReadLine()
                                          While line IsNot Nothing
@@ -44,15 +37,9 @@ Namespace StandIn
                                      End Sub) With {.IsBackground = True}
             reader.Start()
 
-            Dim asm As Assembly = Assembly.LoadFrom(pluginPath)
-            For Each t As Type In asm.GetTypes
-                For Each m As MethodInfo In t.GetMethods(BindingFlags.Public Or BindingFlags.Static)
-                    For Each attr As CommandMethodAttribute In m.GetCustomAttributes(GetType(CommandMethodAttribute), False)
-                        pCommands(attr.GlobalName) = m
-                    Next
-                Next
-            Next
             Write("Loading " & pluginPath & vbLf)
+            Dim asm As Assembly = Assembly.LoadFrom(pluginPath)
+            RegisterCommands(asm)
             For Each t As Type In asm.GetTypes.Where(Function(x) GetType(IExtensionApplication).IsAssignableFrom(x) AndAlso Not x.IsAbstract)
                 Try
                     Dim app As IExtensionApplication = DirectCast(Activator.CreateInstance(t), IExtensionApplication)
@@ -68,13 +55,43 @@ Namespace StandIn
                 Dim line As String = ReadTyped(True)
                 If line Is Nothing Then Exit Do
                 Write(line & vbLf)
-                RunMacro(line)
+                RunCommand(line)
             Loop
 
             Write(vbLf & "Quit" & vbLf)
             Application.RaiseBeginQuit()
             For Each app As IExtensionApplication In pApps
                 app.Terminate()
+            Next
+        End Sub
+
+        ''' <summary>The drawing (stand-in text form) as the current document; a new one without a path.</summary>
+        Public Shared Function OpenDocument(drawingPath As String) As Document
+            Dim db As New Database(False, True)
+            Dim docName As String = "Drawing1.dwg"
+            If Not String.IsNullOrEmpty(drawingPath) Then
+                db.ReadDwgFile(drawingPath, FileOpenMode.OpenForReadAndAllShare, True, Nothing)
+                docName = db.Filename
+            End If
+            Application.DocumentManager.MdiActiveDocument = New Document(db, docName)
+            Return Application.DocumentManager.MdiActiveDocument
+        End Function
+
+        ''' <summary>Registers every command method of the assembly by its name.</summary>
+        Public Shared Sub RegisterCommands(asm As Assembly)
+            For Each t As Type In asm.GetTypes
+                For Each m As MethodInfo In t.GetMethods(BindingFlags.Public Or BindingFlags.Static)
+                    For Each attr As CommandMethodAttribute In m.GetCustomAttributes(GetType(CommandMethodAttribute), False)
+                        pCommands(attr.GlobalName) = m
+                    Next
+                Next
+            Next
+        End Sub
+
+        ''' <summary>Lines typed ahead for the next prompts.</summary>
+        Public Shared Sub TypeAhead(ParamArray lines() As String)
+            For Each line As String In lines
+                pTyped.Add(line)
             Next
         End Sub
 
@@ -95,7 +112,7 @@ Namespace StandIn
             Dim line As String = Nothing
             Do
                 If pTyped.TryTake(line, 20) Then Return line
-                If pTyped.IsCompleted Then Return Nothing
+                If pTyped.IsCompleted OrElse Not pInteractive Then Return Nothing
                 System.Windows.Forms.Application.DoEvents()
                 If atCommandPrompt Then RunQueued()
             Loop
@@ -103,9 +120,10 @@ Namespace StandIn
 
         ''' <summary>
         ''' Runs a command line: a registered command with the rest as its answers (";", a line end
-        ''' and a space outside quotes are Enter), the runner's SELECT, or else echoes it as executed.
+        ''' and a space outside quotes are Enter), the runner's SELECT (the pickfirst selection by
+        ''' handles), or else echoes it as executed. Then what the command queued runs.
         ''' </summary>
-        Private Shared Sub RunMacro(macro As String)
+        Public Shared Sub RunCommand(macro As String)
             Dim text As String = macro.TrimStart
             Dim cut As Integer = text.IndexOfAny({" "c, ";"c, vbCr(0), vbLf(0)})
             Dim name As String = If(cut < 0, text, text.Substring(0, cut)).TrimStart("_"c, "."c, "-"c)
@@ -113,7 +131,6 @@ Namespace StandIn
             If name.Equals("SELECT", StringComparison.OrdinalIgnoreCase) Then
                 Application.DocumentManager.MdiActiveDocument.Editor.SetImpliedSelection(rest)
             ElseIf pCommands.ContainsKey(name) Then
-                pPending.Clear()
                 For Each answer As String In SplitAnswers(rest.TrimEnd(vbCr(0), vbLf(0), ";"c))
                     pPending.Enqueue(answer)
                 Next
@@ -153,16 +170,14 @@ Namespace StandIn
 
         ''' <summary>Runs what SendStringToExecute queued; with the queue empty the drawing is quiescent and idle.</summary>
         Private Shared Sub RunQueued()
-            If RunningCommand.Length > 0 Then Return
-            For round As Integer = 1 To 1000
-                If Queue.Count > 0 Then
-                    RunMacro(Queue.Dequeue)
-                    Return
-                End If
-                Application.DocumentManager.MdiActiveDocument.Editor.RaiseQuiescent()
-                Application.RaiseIdle()
-                If Queue.Count = 0 Then Return
-            Next
+            If RunningCommand.Length > 0 OrElse Application.DocumentManager.MdiActiveDocument Is Nothing Then Return
+            If Queue.Count > 0 Then
+                RunCommand(Queue.Dequeue)
+                Return
+            End If
+            Application.DocumentManager.MdiActiveDocument.Editor.RaiseQuiescent()
+            Application.RaiseIdle()
+            If Queue.Count > 0 Then RunCommand(Queue.Dequeue)
         End Sub
     End Class
 End Namespace

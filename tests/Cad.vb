@@ -1,0 +1,66 @@
+Imports System.Reflection
+Imports StandIn
+Imports TORTERIO.CBox
+
+''' <summary>
+''' Test helper: the CAD stand-in with CBox's commands registered and its modules scanned, behind
+''' the licence check (Initialize is not called; its private steps are called by reflection).
+''' </summary>
+Public Module Cad
+    Private pStarted As Boolean = False
+
+    ''' <summary>The add-in folder: where CBox.dll lies.</summary>
+    Public ReadOnly Property AddInFolder As String
+        Get
+            Return Path.GetDirectoryName(GetType(CBoxLoad).Assembly.Location)
+        End Get
+    End Property
+
+    Public ReadOnly Property DataFolder As String
+        Get
+            Return Path.Combine(AddInFolder, "data")
+        End Get
+    End Property
+
+    ''' <summary>A fresh drawing (a data file's name, or Nothing), CBox's commands and modules.</summary>
+    Public Sub Start(Optional ByVal Drawing As String = Nothing)
+        CadHost.OpenDocument(If(Drawing Is Nothing, Nothing, Path.Combine(DataFolder, Drawing)))
+        If pStarted Then Return
+        pStarted = True
+        CadHost.RegisterCommands(GetType(CBoxLoad).Assembly)
+        ' the first configuration the palette finds: the first *.drf above the add-in folder
+        File.Copy(Path.Combine(DataFolder, "Start.DRF"), Path.Combine(AddInFolder, "..", "Start.DRF"), True)
+        CallPrivate(GetType(CBoxLoad.CBoxInitialize), "InitializeValues_getAssembliesInstalled")
+    End Sub
+
+    Public Function CallPrivate(ByVal T As Type, ByVal Name As String, ParamArray Args() As Object) As Object
+        Return T.GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Static Or BindingFlags.Public).Invoke(Nothing, Args)
+    End Function
+
+    ''' <summary>Runs a typed command line with the answers typed ahead; returns the command line's output.</summary>
+    Public Function Run(ByVal CommandLine As String, ParamArray Answers() As String) As String
+        Return Capture(Sub()
+                           CadHost.TypeAhead(Answers)
+                           CadHost.RunCommand(CommandLine)
+                       End Sub)
+    End Function
+
+    ''' <summary>What the action writes to the command line.</summary>
+    Public Function Capture(ByVal Action As Action) As String
+        Dim previous As TextWriter = Console.Out
+        Dim output As New StringWriter
+        Console.SetOut(output)
+        Try
+            Action()
+        Finally
+            Console.SetOut(previous)
+        End Try
+        Return output.ToString
+    End Function
+
+    ''' <summary>The palette, opened by CBox_Load.</summary>
+    Public Function Palette() As UC_CBoxMain
+        If CBoxLoad.pCBoxMainUI Is Nothing OrElse CBoxLoad.pCBoxMainUI.IsDisposed Then Run("CBox_Load")
+        Return CBoxLoad.pCBoxMainUI
+    End Function
+End Module

@@ -1,0 +1,15 @@
+Imports TORTERIO.CBox
+
+<Collection("CAD")>
+Public Class PaletteTests
+
+    <Fact>
+    Public Sub Load_opensThePaletteWithItsTreeAndModules()
+        Cad.Start()
+        Dim ui As UC_CBoxMain = Cad.Palette()
+        Assert.True(CBoxLoad.CBoxPaletteSet.Visible)
+        Dim modules As String() = ui.TREE_AcScriptModulesLoaded.Nodes.Cast(Of TreeNode).SelectMany(Function(g) g.Nodes.Cast(Of TreeNode)).Select(Function(n) n.Text).ToArray
+        Assert.Contains("Command (extended)", modules)
+        Assert.Contains("Insert Block", modules)
+    End Sub
+End Class
