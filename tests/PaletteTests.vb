@@ -8,6 +8,8 @@ Public Class PaletteTests
         Cad.Start()
         Dim ui As UC_CBoxMain = Cad.Palette()
         Assert.True(CBoxLoad.CBoxPaletteSet.Visible)
+        Dim lines As TreeNode = ui.TREE_DrawFunctions.Nodes("Basics").Nodes("Lines")
+        Assert.Equal("_.LINE", DirectCast(lines.Tag, AcScriptObjects_AcadCommandExtended).CommandStr)
         Dim modules As String() = ui.TREE_AcScriptModulesLoaded.Nodes.Cast(Of TreeNode).SelectMany(Function(g) g.Nodes.Cast(Of TreeNode)).Select(Function(n) n.Text).ToArray
         Assert.Contains("Command (extended)", modules)
         Assert.Contains("Insert Block", modules)
