@@ -279,11 +279,15 @@ Partial Public Class UC_CBoxMain
     End Sub
 
     Private Sub PG_DrawFuncDetails_SelectedObjectsChanged(sender As Object, e As EventArgs) Handles PG_DrawFuncDetails.SelectedObjectsChanged
+        ' Mono's PropertyGrid.Refresh selects the object again and so raises this event again.
+        Static inHandler As Boolean
+        If inHandler Then Exit Sub
 
         If Me.PG_DrawFuncDetails.SelectedObject IsNot Nothing Then
             If TypeOf Me.PG_DrawFuncDetails.SelectedObject Is CBoxBase Then
                 Try
                     ' Refresh first so the grid items exist before they are walked.
+                    inHandler = True
                     Me.PG_DrawFuncDetails.Refresh()
                     Me.PG_DrawFuncDetails.SuspendLayout()
                     Me.PG_DrawFuncDetails.CollapseAllGridItems()
@@ -307,6 +311,7 @@ Partial Public Class UC_CBoxMain
 
                 Catch ex As Exception
                 Finally
+                    inHandler = False
                     Me.PG_DrawFuncDetails.ResumeLayout()
                 End Try
             End If

@@ -1,6 +1,6 @@
 Imports System.Reflection
-Imports StandIn
 Imports TORTERIO.CBox
+Imports StandIn
 
 ''' <summary>
 ''' Test helper: the CAD stand-in with CBox's commands registered and its modules scanned, behind
@@ -33,8 +33,20 @@ Public Module Cad
         CallPrivate(GetType(CBoxLoad.CBoxInitialize), "InitializeValues_getAssembliesInstalled")
     End Sub
 
-    Public Function CallPrivate(ByVal T As Type, ByVal Name As String, ParamArray Args() As Object) As Object
-        Return T.GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Static Or BindingFlags.Public).Invoke(Nothing, Args)
+    ''' <summary>Calls a private method: a shared one of a type, or one of an object.</summary>
+    Public Function CallPrivate(ByVal Target As Object, ByVal Name As String, ParamArray Args() As Object) As Object
+        Dim t As Type = If(TryCast(Target, Type), Target.GetType)
+        Return t.GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Static Or BindingFlags.Instance Or BindingFlags.Public).Invoke(If(TypeOf Target Is Type, Nothing, Target), Args)
+    End Function
+
+    ''' <summary>A fresh copy of a data configuration loaded into the palette's tree (one file name loads only once).</summary>
+    Public Function LoadTree(Optional ByVal DataFile As String = "Start.DRF") As String
+        Dim ui As UC_CBoxMain = Palette()
+        Dim copy As String = Path.Combine(Path.GetTempPath, "CBox_" & Guid.NewGuid.ToString("N") & ".DRF")
+        File.Copy(Path.Combine(DataFolder, DataFile), copy)
+        Assert.True(DrawFuncNodeConfig.importConfigFromFile(copy, ui.TREE_DrawFunctions, ui.PAN_QuickCommands, ui.TXT_TemplateDrawing))
+        ui.TREE_DrawFunctions.ExpandAll()
+        Return copy
     End Function
 
     ''' <summary>Runs a typed command line with the answers typed ahead; returns the command line's output.</summary>

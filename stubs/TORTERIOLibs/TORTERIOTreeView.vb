@@ -87,7 +87,7 @@ Namespace TORTERIO
         End Function
 
         Public Function getNodeAt(pt As Point) As TreeNode
-            Return GetNodeAt(pt)
+            Return MyBase.GetNodeAt(pt)
         End Function
 
         Private Sub ItemsChanged()
