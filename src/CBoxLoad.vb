@@ -988,11 +988,12 @@ Public Class CBoxLoad
             End If
 
             ' The palette is closed and disposed before the UI control is finalized.
-            ' pCBoxPaletteSet itself is not reset to Nothing here.
+            ' pCBoxPaletteSet is reset to Nothing, so a later CBox_Load builds the palette again.
             If Not pCBoxPaletteSet Is Nothing AndAlso Not pCBoxPaletteSet.IsDisposed Then
                 pCBoxPaletteSet.Close()
                 pCBoxPaletteSet.Dispose()
             End If
+            pCBoxPaletteSet = Nothing
 
             If Not pCBoxMainUI Is Nothing AndAlso Not pCBoxMainUI.IsDisposed Then
                 pCBoxMainUI.myFinalize()

@@ -70,6 +70,49 @@ Public Module Cad
         Return output.ToString
     End Function
 
+    ''' <summary>
+    ''' Runs the action and answers each modal window it opens: a file dialog gets FileName typed
+    ''' in, any window is then closed with the answer. Returns the texts each window showed.
+    ''' </summary>
+    Public Function Answering(ByVal Action As Action, Optional ByVal Answer As DialogResult = DialogResult.OK, Optional ByVal FileName As String = Nothing) As List(Of String)
+        Dim seen As New List(Of String)
+        Dim timer As New Timer With {.Interval = 200}
+        AddHandler timer.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                       ' a message box draws its text itself: it is read from the window's fields
+                                       Dim drawn = f.GetType.GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) fi.GetValue(f))
+                                       seen.Add(f.Text & ": " & String.Join(" | ", Texts(f).Concat(drawn)))
+                                       Dim box As Control = Texts(f, True).FirstOrDefault
+                                       If FileName IsNot Nothing AndAlso box IsNot Nothing Then
+                                           box.Text = FileName
+                                           Dim accept As IButtonControl = f.AcceptButton
+                                           If accept IsNot Nothing Then accept.PerformClick() : Continue For
+                                       End If
+                                       f.DialogResult = Answer
+                                   Next
+                               End Sub
+        timer.Start()
+        Try
+            Action()
+        Finally
+            timer.Stop()
+        End Try
+        Return seen
+    End Function
+
+    Private Function Texts(ByVal Parent As Control, Optional ByVal FileBoxes As Boolean = False) As IEnumerable(Of Object)
+        Dim all As New List(Of Object)
+        For Each c As Control In Parent.Controls
+            If FileBoxes Then
+                If TypeOf c Is ComboBox AndAlso c.Visible AndAlso c.Enabled Then all.Add(c)
+            ElseIf c.Text.Length > 0 Then
+                all.Add(c.Text)
+            End If
+            all.AddRange(Texts(c, FileBoxes))
+        Next
+        Return all
+    End Function
+
     ''' <summary>The palette, opened by CBox_Load.</summary>
     Public Function Palette() As UC_CBoxMain
         If CBoxLoad.pCBoxMainUI Is Nothing OrElse CBoxLoad.pCBoxMainUI.IsDisposed Then Run("CBox_Load")

@@ -1,3 +1,4 @@
+Imports System.Reflection
 Imports TORTERIO.CBox
 
 <Collection("CAD")>
@@ -6,6 +7,10 @@ Public Class PaletteTests
     <Fact>
     Public Sub Load_opensThePaletteWithItsTreeAndModules()
         Cad.Start()
+        ' as at a new start of the CAD program: no palette, no configuration read yet
+        If CBoxLoad.pCBoxMainUI IsNot Nothing Then CBoxLoad.pCBoxMainUI.UnsavedChangesExist = False
+        Cad.Run("CBox_UnLoad")
+        GetType(DrawFuncNodeConfig).GetField("pConfigFileFilledPrev", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, "")
         Dim ui As UC_CBoxMain = Cad.Palette()
         Assert.True(CBoxLoad.CBoxPaletteSet.Visible)
         Dim lines As TreeNode = ui.TREE_DrawFunctions.Nodes("Basics").Nodes("Lines")

@@ -398,7 +398,9 @@ Namespace Bricscad.Windows
             pForm.Hide()
         End Sub
 
+        ''' <summary>The added controls stay their owner's: they are taken out before the window goes.</summary>
         Public Sub Dispose() Implements IDisposable.Dispose
+            pForm.Controls.Clear()
             pForm.Dispose()
         End Sub
     End Class
