@@ -71,24 +71,27 @@ Public Module Cad
     End Function
 
     ''' <summary>
-    ''' Runs the action and answers each modal window it opens: a file dialog gets FileName typed
-    ''' in, any window is then closed with the answer. Returns the texts each window showed.
+    ''' Runs the action and answers the modal windows it opens, one answer each in turn: a file
+    ''' dialog gets the answer typed in as the file name, any other window gets the button with the
+    ''' answer's text clicked; without an answer a window is cancelled. Returns what each showed.
     ''' </summary>
-    Public Function Answering(ByVal Action As Action, Optional ByVal Answer As DialogResult = DialogResult.OK, Optional ByVal FileName As String = Nothing) As List(Of String)
+    Public Function Answering(ByVal Action As Action, ParamArray Answers() As String) As List(Of String)
         Dim seen As New List(Of String)
+        Dim pending As New Queue(Of String)(Answers)
         Dim timer As New Timer With {.Interval = 200}
         AddHandler timer.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal AndAlso x.Visible).ToList
                                        ' a message box draws its text itself: it is read from the window's fields
                                        Dim drawn = f.GetType.GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) fi.GetValue(f))
                                        seen.Add(f.Text & ": " & String.Join(" | ", Texts(f).Concat(drawn)))
-                                       Dim box As Control = Texts(f, True).FirstOrDefault
-                                       If FileName IsNot Nothing AndAlso box IsNot Nothing Then
-                                           box.Text = FileName
-                                           Dim accept As IButtonControl = f.AcceptButton
-                                           If accept IsNot Nothing Then accept.PerformClick() : Continue For
+                                       Dim answer As String = If(pending.Count > 0, pending.Dequeue, Nothing)
+                                       Dim fileBox As Control = Controls(f).FirstOrDefault(Function(c) TypeOf c Is ComboBox AndAlso DirectCast(c, ComboBox).DropDownStyle = ComboBoxStyle.DropDown AndAlso c.Visible)
+                                       Dim button As IButtonControl = TryCast(Controls(f).FirstOrDefault(Function(c) TypeOf c Is Button AndAlso c.Text = answer), IButtonControl)
+                                       If answer IsNot Nothing AndAlso button Is Nothing AndAlso fileBox IsNot Nothing Then
+                                           fileBox.Text = answer
+                                           button = f.AcceptButton
                                        End If
-                                       f.DialogResult = Answer
+                                       If button IsNot Nothing Then button.PerformClick() Else f.DialogResult = DialogResult.Cancel
                                    Next
                                End Sub
         timer.Start()
@@ -100,17 +103,17 @@ Public Module Cad
         Return seen
     End Function
 
-    Private Function Texts(ByVal Parent As Control, Optional ByVal FileBoxes As Boolean = False) As IEnumerable(Of Object)
-        Dim all As New List(Of Object)
+    Private Function Controls(ByVal Parent As Control) As List(Of Control)
+        Dim all As New List(Of Control)
         For Each c As Control In Parent.Controls
-            If FileBoxes Then
-                If TypeOf c Is ComboBox AndAlso c.Visible AndAlso c.Enabled Then all.Add(c)
-            ElseIf c.Text.Length > 0 Then
-                all.Add(c.Text)
-            End If
-            all.AddRange(Texts(c, FileBoxes))
+            all.Add(c)
+            all.AddRange(Controls(c))
         Next
         Return all
+    End Function
+
+    Private Function Texts(ByVal Parent As Control) As IEnumerable(Of Object)
+        Return Controls(Parent).Where(Function(c) c.Text.Length > 0).Select(Function(c) c.Text)
     End Function
 
     ''' <summary>The palette, opened by CBox_Load.</summary>

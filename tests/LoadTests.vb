@@ -51,11 +51,11 @@ Public Class LoadTests
     Public Sub UnLoad_closesThePalette_andAskToSaveOnlyWhenSet()
         Cad.Run("CBox_ConfigSaveRequest", "0")
         Cad.Palette().UnsavedChangesExist = True
-        Assert.Empty(Cad.Answering(Sub() Cad.Run("CBox_UnLoad"), DialogResult.No))
+        Assert.Empty(Cad.Answering(Sub() Cad.Run("CBox_UnLoad"), "No"))
         Assert.Null(CBoxLoad.pCBoxMainUI)
         Cad.Run("CBox_ConfigSaveRequest", "7")
         Cad.Palette().UnsavedChangesExist = True
-        Dim asked As List(Of String) = Cad.Answering(Sub() Cad.Run("CBox_UnLoad"), DialogResult.No)
+        Dim asked As List(Of String) = Cad.Answering(Sub() Cad.Run("CBox_UnLoad"), "No")
         Assert.Contains(asked, Function(t) t.Contains("unsaved modifications"))
         Cad.Run("CBox_Load")
         Assert.True(CBoxLoad.CBoxPaletteSet.Visible)
@@ -63,7 +63,7 @@ Public Class LoadTests
 
     <Fact>
     Public Sub ListModules_writesOneRowAModule()
-        Dim shown As List(Of String) = Cad.Answering(Sub() Cad.Run("CBox_ListModules"))
+        Dim shown As List(Of String) = Cad.Answering(Sub() Cad.Run("CBox_ListModules"), "OK")
         Dim rows As String() = File.ReadAllLines(Path.Combine(Path.GetTempPath, "CBoxModules.csv"))
         Assert.StartsWith("""ASMName"";""isFree""", rows(0))
         Assert.Contains(rows, Function(r) r.StartsWith("""TORTERIO.CBox.AcScriptObjects_CADBLOCK_BlockInsert"";""True"";""CAD"";""CADBLOCK_BlockInsert"";""Insert Block"";"))
