@@ -28,8 +28,8 @@ Public Class CBoxToolsCAD
             Dim subFolders As Boolean = folderName.EndsWith("\...") OrElse folderName.EndsWith("/...")
             If subFolders Then folderName = folderName.Substring(0, folderName.Length - 4)
             If folderName.Length > 0 AndAlso Directory.Exists(folderName) Then
-                For Each file As String In Directory.GetFiles(folderName, "*.dwg", If(subFolders, SearchOption.AllDirectories, SearchOption.TopDirectoryOnly))
-                    If Path.GetFileNameWithoutExtension(file).Equals(BlockName, StringComparison.OrdinalIgnoreCase) Then Return file
+                For Each file As String In Directory.GetFiles(folderName, BlockName & ".*", If(subFolders, SearchOption.AllDirectories, SearchOption.TopDirectoryOnly))
+                    If file.EndsWith(".dwg", StringComparison.OrdinalIgnoreCase) Then Return file
                 Next
             End If
         Next

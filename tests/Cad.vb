@@ -1,6 +1,5 @@
 Imports System.Reflection
 Imports TORTERIO.CBox
-Imports StandIn
 
 ''' <summary>
 ''' Test helper: the CAD stand-in with CBox's commands registered and its modules scanned, behind

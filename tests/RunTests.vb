@@ -1,5 +1,4 @@
 Imports System.Reflection
-Imports StandIn
 Imports Bricscad.ApplicationServices
 Imports TORTERIO.CBox
 

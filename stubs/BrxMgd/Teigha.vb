@@ -453,7 +453,7 @@ Namespace Teigha.DatabaseServices
 
         Private Sub ReadTextDrawing(fileName As String)
             If Not File.Exists(fileName) Then Throw New FileNotFoundException("eFileNotFound", fileName)
-            Filename = Path.GetFullPath(fileName)
+            Me.Filename = Path.GetFullPath(fileName)
             Dim current As BlockTableRecord = BlockTableObj.Records(BlockTableRecord.ModelSpace)
             Dim lastInsert As BlockReference = Nothing
             Dim lineNo As Integer = 0
