@@ -29,7 +29,8 @@ Public Class CBox_CadUserInterface
         Dim tb As Bricscad.Windows.RibbonButton = CType(parameter, Bricscad.Windows.RibbonButton)
 
         If Not tb.CommandParameter Is Nothing AndAlso Not String.IsNullOrEmpty(tb.CommandParameter.ToString) Then
-          CBoxLoad.CBoxCommands.CBox_CommandFromPath(tb.CommandParameter.ToString)
+          ' The parameter is a macro, CBox_COMMANDX "<path>"; the path between the quotes is run.
+          CBoxLoad.CBoxCommands.CBox_CommandFromPath(tb.CommandParameter.ToString.Split(Chr(34))(1))
         End If
 
       End If
@@ -211,9 +212,10 @@ Public Class CBox_CadUserInterface
           newitem.Image = Nothing
           newitem.LargeImage = Nothing
         End If
-        ' Example: FullPath "Ribbon\Walls\Door" becomes CBox_COMMANDX "Ribbon/Walls/Door"; which
-        ' Execute passes whole to CBox_CommandFromPath.
+        ' Example: FullPath "Ribbon\Walls\Door" becomes CBox_COMMANDX "Ribbon/Walls/Door"; whose
+        ' quoted path the command handler passes to CBox_CommandFromPath.
         newitem.CommandParameter = "CBox_COMMANDX " & Chr(34) & CommandStr.Replace("\", "/") & Chr(34) & ";"
+        newitem.CommandHandler = New CBoxRibbonCommandhandler
         ' Add the new item to the collection.
         PanSource.Items.Add(newitem)
         myButton = newitem

@@ -242,15 +242,15 @@ Partial Public Class UC_CBoxMain
     End Sub
 
     ''' <summary>
-    ''' Applies the check state to the node and, depth first, to all its descendants. A non-empty
-    ''' Tag is converted to CBoxBase here, so nodes reaching this method carry a CBoxBase or no Tag.
+    ''' Applies the check state to the node and, depth first, to all its descendants. Only a CBoxBase
+    ''' Tag is enabled or disabled; other Tags (HMap functions) only get their check box set.
     ''' </summary>
     Private Sub setNodeCheck(ByRef Node As TreeNode, ByVal Checked As Boolean)
 
         If Node Is Nothing Then Exit Sub
         If Node.Tag IsNot Nothing Then
             'Prüfen ob Elemt überhaupt gesetzt werden darf 
-            Dim CntrlLib As CBoxBase = Node.Tag
+            Dim CntrlLib As CBoxBase = TryCast(Node.Tag, CBoxBase)
             'Set node
             If CntrlLib IsNot Nothing Then
                 ' Unsaved changes are flagged only when the enabled state really changes.

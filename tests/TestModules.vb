@@ -22,3 +22,28 @@ Public Class TestModuleNeedsBase
     Public Overrides ReadOnly Property isMissingBaseSoftware As Boolean = True
     Public Overrides ReadOnly Property missingBaseSoftwareName As String = "GIS-Base"
 End Class
+
+''' <summary>Modules for the module list's rules: limited to customers, outdated, disabled.</summary>
+Public Class TestModuleLimited
+    Inherits TestModuleIf
+    Public Overrides ReadOnly Property AcScriptItemName_DISPLAY As String = "Limited"
+    Public Overrides ReadOnly Property ModuleLimitedToCompanies As String = "ACME;B*"
+End Class
+
+Public Class TestModuleOpenToAll
+    Inherits TestModuleIf
+    Public Overrides ReadOnly Property AcScriptItemName_DISPLAY As String = "Open"
+    Public Overrides ReadOnly Property ModuleLimitedToCompanies As String = "ACME;*"
+End Class
+
+Public Class TestModuleOutdated
+    Inherits TestModuleIf
+    Public Overrides ReadOnly Property AcScriptItemName_DISPLAY As String = "Outdated"
+    Public Overrides ReadOnly Property isOutdated As Boolean = True
+End Class
+
+Public Class TestModuleDisabled
+    Inherits TestModuleIf
+    Public Overrides ReadOnly Property AcScriptItemName_DISPLAY As String = "Disabled"
+    Public Overrides ReadOnly Property AcScriptItemEnabled As Boolean = False
+End Class

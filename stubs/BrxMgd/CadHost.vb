@@ -175,8 +175,13 @@ Namespace StandIn
                 RunCommand(Queue.Dequeue)
                 Return
             End If
-            Application.DocumentManager.MdiActiveDocument.Editor.RaiseQuiescent()
-            Application.RaiseIdle()
+            Try
+                Application.DocumentManager.MdiActiveDocument.Editor.RaiseQuiescent()
+                Application.RaiseIdle()
+            Catch ex As System.Exception
+                ' as the CAD program does, an exception of a plug-in's event handler is reported
+                Write(vbLf & "Exception in an event handler: " & ex.ToString & vbLf)
+            End Try
             If Queue.Count > 0 Then RunCommand(Queue.Dequeue)
         End Sub
     End Class
