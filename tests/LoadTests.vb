@@ -59,6 +59,10 @@ Public Class LoadTests
         Assert.Contains(asked, Function(t) t.Contains("unsaved modifications"))
         Cad.Run("CBox_Load")
         Assert.True(CBoxLoad.CBoxPaletteSet.Visible)
+        ' quitting the CAD program unloads CBox as well
+        Cad.Run("CBox_ConfigSaveRequest", "0")
+        CadHost.Quit()
+        Assert.Null(CBoxLoad.pCBoxMainUI)
     End Sub
 
     <Fact>

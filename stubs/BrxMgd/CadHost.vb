@@ -58,6 +58,11 @@ Namespace StandIn
                 RunCommand(line)
             Loop
 
+            Quit()
+        End Sub
+
+        ''' <summary>Ends the CAD program: BeginQuit, then each plug-in's Terminate.</summary>
+        Public Shared Sub Quit()
             Write(vbLf & "Quit" & vbLf)
             Application.RaiseBeginQuit()
             For Each app As IExtensionApplication In pApps
