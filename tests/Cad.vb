@@ -115,6 +115,13 @@ Public Module Cad
         Return Controls(Parent).Where(Function(c) c.Text.Length > 0).Select(Function(c) c.Text)
     End Function
 
+    ''' <summary>The messages that the action adds, as they are shown on the command line.</summary>
+    Public Function Messages(ByVal Action As Action) As String
+        Dim since As Long = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
+        Action()
+        Return Capture(Sub() TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesShow(since, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, Nothing, False, False, False))
+    End Function
+
     ''' <summary>The palette, opened by CBox_Load.</summary>
     Public Function Palette() As UC_CBoxMain
         If CBoxLoad.pCBoxMainUI Is Nothing OrElse CBoxLoad.pCBoxMainUI.IsDisposed Then Run("CBox_Load")

@@ -1,5 +1,4 @@
 Imports TORTERIO.CBox
-Imports TORTERIO.TORTERIOTools.TORTERIOMessaging
 
 ''' <summary>Configuration files (.drf): open, save, save as, history, drop.</summary>
 <Collection("CAD")>
@@ -19,12 +18,6 @@ Public Class FileTests
         Dim target As String = Path.Combine(folder, Name)
         File.Copy(Path.Combine(Cad.DataFolder, DataFile), target)
         Return target
-    End Function
-
-    Private Function Messages(ByVal Action As Action) As String
-        Dim since As Long = MessagesLastID(MsgTypes.All)
-        Action()
-        Return Cad.Capture(Sub() MessagesShow(since, MsgTypes.All, Nothing, False, False, False))
     End Function
 
     <Fact>

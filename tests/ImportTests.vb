@@ -29,12 +29,6 @@ Public Class ImportTests
         Return Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray
     End Function
 
-    Private Function Messages(ByVal Action As Action) As String
-        Dim since As Long = MessagesLastID(MsgTypes.All)
-        Action()
-        Return Cad.Capture(Sub() MessagesShow(since, MsgTypes.All, Nothing, False, False, False))
-    End Function
-
     <Fact>
     Public Sub Command_importsThePickfirstSelectionByLayerAndType()
         Cad.Run("SELECT A1 A2 A3 A4 A5 A6 A8 A9")
