@@ -11,6 +11,7 @@ Public Class PaletteTests
         If CBoxLoad.pCBoxMainUI IsNot Nothing Then CBoxLoad.pCBoxMainUI.UnsavedChangesExist = False
         Cad.Run("CBox_UnLoad")
         GetType(DrawFuncNodeConfig).GetField("pConfigFileFilledPrev", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, "")
+        My.MySettings.Default.ConfigFilesHistorical = ""
         Dim ui As UC_CBoxMain = Cad.Palette()
         Assert.True(CBoxLoad.CBoxPaletteSet.Visible)
         Dim lines As TreeNode = ui.TREE_DrawFunctions.Nodes("Basics").Nodes("Lines")
