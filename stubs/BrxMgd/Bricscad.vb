@@ -415,7 +415,6 @@ Namespace Bricscad.Windows
 
     Public Class RibbonItem
         Public Property Id As String = ""
-        Public Property Text As String = ""
     End Class
 
     ''' <summary>A plain object; Image and LargeImage hold what the caller gives (WPF images in the real program).</summary>

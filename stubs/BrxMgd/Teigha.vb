@@ -43,10 +43,8 @@ Namespace Teigha.Runtime
     End Interface
 
     Public Class RXClass
-        Public ReadOnly Property Name As String
         Public ReadOnly Property DxfName As String
-        Friend Sub New(name As String, dxfName As String)
-            Me.Name = name
+        Friend Sub New(dxfName As String)
             Me.DxfName = dxfName
         End Sub
     End Class
@@ -150,11 +148,6 @@ Namespace Teigha.DatabaseServices
                 Return Obj IsNot Nothing
             End Get
         End Property
-        Public ReadOnly Property IsNull As Boolean
-            Get
-                Return Obj Is Nothing
-            End Get
-        End Property
         Public ReadOnly Property IsErased As Boolean
             Get
                 Return Obj IsNot Nothing AndAlso Obj.IsErased
@@ -168,11 +161,6 @@ Namespace Teigha.DatabaseServices
         Public ReadOnly Property Handle As Long
             Get
                 Return If(Obj Is Nothing, 0, Obj.Handle)
-            End Get
-        End Property
-        Public ReadOnly Property Database As Database
-            Get
-                Return Obj?.Database
             End Get
         End Property
         Public Overrides Function ToString() As String
@@ -197,7 +185,7 @@ Namespace Teigha.DatabaseServices
         End Property
         Friend Overridable ReadOnly Property RxClass As Teigha.Runtime.RXClass
             Get
-                Return New Teigha.Runtime.RXClass(Me.GetType.Name, Me.GetType.Name.ToUpper)
+                Return New Teigha.Runtime.RXClass(Me.GetType.Name.ToUpper)
             End Get
         End Property
         Public Sub Dispose() Implements IDisposable.Dispose
@@ -214,7 +202,7 @@ Namespace Teigha.DatabaseServices
         Friend Property DxfName As String = ""
         Friend Overrides ReadOnly Property RxClass As Teigha.Runtime.RXClass
             Get
-                Return New Teigha.Runtime.RXClass(Me.GetType.Name, DxfName)
+                Return New Teigha.Runtime.RXClass(DxfName)
             End Get
         End Property
     End Class
@@ -340,12 +328,7 @@ Namespace Teigha.DatabaseServices
             If Not id.IsValid Then Throw New InvalidOperationException("eNullObjectId")
             Return id.Obj
         End Function
-        Public Function GetObject(id As ObjectId, mode As OpenMode, openErased As Boolean) As DBObject
-            Return GetObject(id, mode)
-        End Function
         Public Sub Commit()
-        End Sub
-        Public Sub Abort()
         End Sub
         Public Sub Dispose() Implements IDisposable.Dispose
             _IsDisposed = True
