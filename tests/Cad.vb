@@ -122,6 +122,16 @@ Public Module Cad
         Return Capture(Sub() TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesShow(since, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, Nothing, False, False, False))
     End Function
 
+    ''' <summary>The node at the path of texts below the collection.</summary>
+    Public Function At(ByVal Nodes As TreeNodeCollection, ParamArray Path() As String) As TreeNode
+        Dim found As TreeNode = Nothing
+        For Each text As String In Path
+            found = Nodes.Cast(Of TreeNode).First(Function(n) n.Text = text)
+            Nodes = found.Nodes
+        Next
+        Return found
+    End Function
+
     ''' <summary>The palette, opened by CBox_Load.</summary>
     Public Function Palette() As UC_CBoxMain
         If CBoxLoad.pCBoxMainUI Is Nothing OrElse CBoxLoad.pCBoxMainUI.IsDisposed Then Run("CBox_Load")

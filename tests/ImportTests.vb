@@ -15,16 +15,6 @@ Public Class ImportTests
         tree.Nodes.Clear()
     End Sub
 
-    ''' <summary>The node at the path of texts below the collection.</summary>
-    Private Function At(ByVal Nodes As TreeNodeCollection, ParamArray Path() As String) As TreeNode
-        Dim found As TreeNode = Nothing
-        For Each text As String In Path
-            found = Nodes.Cast(Of TreeNode).First(Function(n) n.Text = text)
-            Nodes = found.Nodes
-        Next
-        Return found
-    End Function
-
     Private Function Texts(ByVal Nodes As TreeNodeCollection) As String()
         Return Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray
     End Function

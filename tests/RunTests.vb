@@ -18,13 +18,7 @@ Public Class RunTests
     End Sub
 
     Private Function Node(ByVal FullPath As String) As TreeNode
-        Dim nodes As TreeNodeCollection = ui.TREE_DrawFunctions.Nodes
-        Dim found As TreeNode = Nothing
-        For Each part As String In FullPath.Split("\"c)
-            found = nodes(part)
-            nodes = found.Nodes
-        Next
-        Return found
+        Return Cad.At(ui.TREE_DrawFunctions.Nodes, FullPath.Split("\"c))
     End Function
 
     Private Sub Mouse(ByVal Handler As String, ByVal N As TreeNode)

@@ -17,13 +17,7 @@ Public Class UiTests
     End Sub
 
     Private Function Node(ByVal FullPath As String) As TreeNode
-        Dim nodes As TreeNodeCollection = tree.Nodes
-        Dim found As TreeNode = Nothing
-        For Each part As String In FullPath.Split("\"c)
-            found = nodes.Cast(Of TreeNode).First(Function(n) n.Text = part)
-            nodes = found.Nodes
-        Next
-        Return found
+        Return Cad.At(tree.Nodes, FullPath.Split("\"c))
     End Function
 
     Private Sub Click(ByVal Handler As String, Optional ByVal Sender As Object = Nothing)
