@@ -36,13 +36,17 @@ Public Class CBoxToolsCAD
         Return ""
     End Function
 
+    Private Shared Function definesBlock(ByVal Db As Database, ByVal BlockName As String) As Boolean
+        Using tr As Transaction = Db.TransactionManager.StartOpenCloseTransaction
+            Return TORTERIOAcTools.getBlockDef(tr, Db, BlockName, OpenMode.ForRead) IsNot Nothing
+        End Using
+    End Function
+
     Private Shared Function templateDefines(ByVal BlockName As String) As Boolean
         If Not File.Exists(Settings_TemplateDrawing) Then Return False
         Using db As New Database(False, True)
             db.ReadDwgFile(Settings_TemplateDrawing, FileOpenMode.OpenForReadAndAllShare, True, Nothing)
-            Using tr As Transaction = db.TransactionManager.StartOpenCloseTransaction
-                Return TORTERIOAcTools.getBlockDef(tr, db, BlockName, OpenMode.ForRead) IsNot Nothing
-            End Using
+            Return definesBlock(db, BlockName)
         End Using
     End Function
 
@@ -74,15 +78,17 @@ Public Class CBoxToolsCAD
                                                   ByVal Db As Database, ByVal Tr As Transaction) As ObjectId
         Dim rec As BlockTableRecord = TORTERIOAcTools.getBlockDef(Tr, Db, BlockName, OpenMode.ForRead)
         If rec IsNot Nothing Then Return rec.ObjectId
-        Dim source As String = ""
-        If FromTemplate AndAlso templateDefines(BlockName) Then
-            source = Settings_TemplateDrawing
-        ElseIf FromBlockPaths Then
-            source = findBlockFile(BlockName)
+        If FromTemplate AndAlso File.Exists(Settings_TemplateDrawing) Then
+            Using template As New Database(False, True)
+                template.ReadDwgFile(Settings_TemplateDrawing, FileOpenMode.OpenForReadAndAllShare, True, Nothing)
+                If definesBlock(template, BlockName) Then Return Db.Insert(BlockName, template, False)
+            End Using
         End If
-        If source.Length = 0 Then Return ObjectId.Null
+        Dim blockFile As String = If(FromBlockPaths, findBlockFile(BlockName), "")
+        If blockFile.Length = 0 Then Return ObjectId.Null
+        ' a block file is the block itself
         Using sourceDb As New Database(False, True)
-            sourceDb.ReadDwgFile(source, FileOpenMode.OpenForReadAndAllShare, True, Nothing)
+            sourceDb.ReadDwgFile(blockFile, FileOpenMode.OpenForReadAndAllShare, True, Nothing)
             Return Db.Insert(BlockName, sourceDb, False)
         End Using
     End Function
