@@ -497,7 +497,7 @@ Namespace TORTERIO.CBox
         ''' </summary>
         <XmlArray("DrawFuncNodes")> <XmlArrayItem("DrawFuncNode", GetType(String))> Public DrawFuncNodes As New ArrayList
         Public TemplateDrawing As String = ""
-        Private Shared pConfigFileFilledPrev As String = ""
+        Friend Shared pConfigFileFilledPrev As String = ""
 
 #Region "New"
         Public Sub New()

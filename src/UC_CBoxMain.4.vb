@@ -159,6 +159,7 @@ Partial Public Class UC_CBoxMain
 
     Public Sub myFinalize()
         TREE_DrawFunctions.Nodes.Clear()
+        DrawFuncNodeConfig.pConfigFileFilledPrev = ""
     End Sub
 
     ''' <summary>
@@ -416,6 +417,7 @@ Partial Public Class UC_CBoxMain
     ''' method.
     ''' </summary>
     Private Sub COMB_FullFileNameChanged(ByVal FullFileNameNew As String)
+        If String.IsNullOrEmpty(FullFileNameNew) Then Exit Sub
         pCOMBListUpdating = True
 
         'Workaround in order to save settings first
@@ -431,6 +433,7 @@ Partial Public Class UC_CBoxMain
                 End If
             End If
             If DoSaveChanges = True Then CMD_DrawFunc_SaveTree_Click(Nothing, Nothing)
+            UnsavedChangesExist = False
         End If
 
 
@@ -582,10 +585,8 @@ Partial Public Class UC_CBoxMain
         dlg.CheckPathExists = True
         dlg.DefaultExt = ".DWG"
         If lFullFileName <> "" Then
-            dlg.FileName = TORTERIO.TORTERIOTools.TORTERIOString.TORTERIO_StringPart(lFullFileName, -1, "\")
-            ' Left keeps Length - FileName.Length - 1 characters, dropping the name and the
-            ' separator before it; a 10 character path with a 5 character name keeps 4.
-            dlg.InitialDirectory = Microsoft.VisualBasic.Strings.Left(lFullFileName, lFullFileName.Length - dlg.FileName.Length - 1)
+            dlg.FileName = System.IO.Path.GetFileName(lFullFileName)
+            dlg.InitialDirectory = System.IO.Path.GetDirectoryName(lFullFileName)
         End If
         dlg.Filter = "Drawing Files (*.dwg)|*.dwg"
         dlg.Multiselect = False

@@ -310,20 +310,18 @@ Partial Public Class UC_CBoxMain
     Private Sub MenPop1_ItemShowHideCheckbox_Click(sender As Object, e As EventArgs) Handles MenPop1_ItemShowHideCheckbox.Click
 
         TreeDrawFunctions.SuspendLayout()
+        pBlockNodeCheckedEvents = True
         TreeDrawFunctions.CheckBoxes = Not TreeDrawFunctions.CheckBoxes
 
         If TreeDrawFunctions.CheckBoxes = True Then
             'setzen: weil gerade vorher mit self.checkbock=false alle checked-flags reset wurden!!!!
 
-            pBlockNodeCheckedEvents = True
-
             ' Must run after CheckBoxes is set to True, because the toggle has just cleared the
             ' flags that are restored here.
             restoreCheckedFlag(TreeDrawFunctions.Nodes)
 
-            pBlockNodeCheckedEvents = False
-
         End If
+        pBlockNodeCheckedEvents = False
 
         If TreeDrawFunctions.SelectedNode IsNot Nothing Then
             TreeDrawFunctions.SelectedNode.EnsureVisible()

@@ -33,9 +33,11 @@ Public Class FileTests
             Assert.Contains(asked, Function(t) t.Contains("unsaved modifications"))
             Assert.Equal("Other", ui.TREE_DrawFunctions.Nodes(0).Text)
             Assert.Equal(b & ";" & a & ";", My.MySettings.Default.ConfigFilesHistorical)
-            ui.UnsavedChangesExist = False
-            ' typed into the history box up to an existing file
-            ui.COMB_ConfigCurrentAndHistory.Text = a
+            Assert.False(ui.UnsavedChangesExist)
+            ' typed into the history box up to an existing file: asked once, whatever the answer
+            ui.UnsavedChangesExist = True
+            asked = Cad.Answering(Sub() ui.COMB_ConfigCurrentAndHistory.Text = a, "No", "No")
+            Assert.Single(asked)
             Assert.Equal("Basics", ui.TREE_DrawFunctions.Nodes(0).Text)
             Assert.Equal(a & ";" & b & ";", My.MySettings.Default.ConfigFilesHistorical)
             Assert.Equal(a, CallPrivate(ui, "getConfigFileName", False, False))

@@ -59,6 +59,7 @@ Public Class LoadTests
         Assert.Contains(asked, Function(t) t.Contains("unsaved modifications"))
         Cad.Run("CBox_Load")
         Assert.True(CBoxLoad.CBoxPaletteSet.Visible)
+        Assert.NotEmpty(CBoxLoad.pCBoxMainUI.TREE_DrawFunctions.Nodes)
         ' quitting the CAD program unloads CBox as well
         Cad.Run("CBox_ConfigSaveRequest", "0")
         CadHost.Quit()

@@ -166,17 +166,19 @@ Public Class UiTests
     Public Sub CheckBoxes_shownWithTheFlagsOfTheFunctions()
         Dim shown As Boolean = tree.CheckBoxes
         DirectCast(Node("Basics\Door").Tag, CBoxBase).UserDef_FunctionEnabled = False
-        DirectCast(Node("Basics\Lines").Tag, CBoxBase).UserDef_FunctionEnabled = False
-        If shown Then Click("MenPop1_ItemShowHideCheckbox_Click")
-        Click("MenPop1_ItemShowHideCheckbox_Click")
+        If shown Then ui.MenPop1_ItemShowHideCheckbox.PerformClick()
+        ui.MenPop1_ItemShowHideCheckbox.PerformClick()
         Assert.True(tree.CheckBoxes)
         Assert.True(My.MySettings.Default.TREE_ShowCheckBoxes)
         Assert.False(Node("Basics\Door").Checked)
-        Assert.False(Node("Basics").Checked)
+        Assert.True(Node("Basics\Lines").Checked)
         Assert.True(Node("HMap Line").Checked)
-        Assert.False(DirectCast(Node("Basics\Lines").Tag, CBoxBase).UserDef_FunctionEnabled)
-        Click("MenPop1_ItemShowHideCheckbox_Click")
+        Assert.False(DirectCast(Node("Basics\Door").Tag, CBoxBase).UserDef_FunctionEnabled)
+        ' hidden again: no function changes
+        ui.MenPop1_ItemShowHideCheckbox.PerformClick()
         Assert.False(tree.CheckBoxes)
+        Assert.True(DirectCast(Node("Basics\Lines").Tag, CBoxBase).UserDef_FunctionEnabled)
+        Assert.False(ui.UnsavedChangesExist)
     End Sub
 
     Private Function GridItem(ByVal Label As String) As GridItem
@@ -266,9 +268,8 @@ Public Class UiTests
     <Fact>
     Public Sub Settings_templateDrawingAndBlockPaths_reachTheCadTools()
         Dim template As String = Path.Combine(Cad.DataFolder, "Template.dwg")
-        ' (the dialog's start folder is cut from the text at "\": with a file set, that fails on Linux paths)
-        ui.TXT_TemplateDrawing.Text = ""
-        Cad.Answering(Sub() Click("CMD_TemplateDrawing_Select_Click"), template)
+        ui.TXT_TemplateDrawing.Text = Path.Combine(Cad.DataFolder, "Plan.dwg")
+        Cad.Answering(Sub() ui.CMD_TemplateDrawing_Select.PerformClick(), template)
         Assert.Equal(template, CBoxToolsCAD.Settings_TemplateDrawing)
         ui.TXT_TemplateDrawing.Text = Path.Combine(Cad.DataFolder, "Start.DRF")
         Assert.Equal(template, My.MySettings.Default.TemplateDrawing)
