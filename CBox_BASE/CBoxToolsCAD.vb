@@ -36,7 +36,7 @@ Public Class CBoxToolsCAD
         Return ""
     End Function
 
-    Private Shared Function definesBlock(ByVal Db As Database, ByVal BlockName As String) As Boolean
+    Public Shared Function definesBlock(ByVal Db As Database, ByVal BlockName As String) As Boolean
         Using tr As Transaction = Db.TransactionManager.StartOpenCloseTransaction
             Return TORTERIOAcTools.getBlockDef(tr, Db, BlockName, OpenMode.ForRead) IsNot Nothing
         End Using
@@ -81,7 +81,7 @@ Public Class CBoxToolsCAD
         If FromTemplate AndAlso File.Exists(Settings_TemplateDrawing) Then
             Using template As New Database(False, True)
                 template.ReadDwgFile(Settings_TemplateDrawing, FileOpenMode.OpenForReadAndAllShare, True, Nothing)
-                If definesBlock(template, BlockName) Then Return Db.Insert(BlockName, template, False)
+                If definesBlock(template, BlockName) Then Return Db.Insert(BlockName, BlockName, template, False)
             End Using
         End If
         Dim blockFile As String = If(FromBlockPaths, findBlockFile(BlockName), "")

@@ -19,7 +19,7 @@ Public Class AcScriptObjects_AcadCommandExtended
     Public Overrides ReadOnly Property AcScriptItemName_DISPLAY As String = "Command (extended)"
     Public Overrides ReadOnly Property AcScriptItemGroupName As String = "CAD"
     Public Overrides ReadOnly Property AcScriptItemDescription As String = "Runs a command with layer, colour, linetype, lineweight and text style set first."
-    Public Overrides ReadOnly Property AcScriptItemDescriptionsLong As String = "Runs the command string (parts separated by "";"") after setting the given layer, colour, linetype, lineweight and text style as current."
+    Public Overrides ReadOnly Property AcScriptItemDescriptionsLong As String = "Runs the command string (parts separated by semicolons) after setting the given layer, colour, linetype, lineweight and text style as current."
     Public Overrides ReadOnly Property DateFunctionIntroduction As String = "2008-11-05"
     Public Overrides ReadOnly Property DateFunctionLastUpdate As String = "2026-12-15"
 
@@ -126,7 +126,11 @@ Public Class AcScriptObjects_CADBLOCK_BlockInsert
                 If TORTERIOAcTools.getBlockDef(tr, Doc.Database, name, OpenMode.ForRead) Is Nothing AndAlso File.Exists(sourceFile) Then
                     Using sourceDb As New Database(False, True)
                         sourceDb.ReadDwgFile(sourceFile, FileOpenMode.OpenForReadAndAllShare, True, Nothing)
-                        Doc.Database.Insert(name, sourceDb, False)
+                        If CBoxToolsCAD.definesBlock(sourceDb, name) Then
+                            Doc.Database.Insert(name, name, sourceDb, False)
+                        Else
+                            Doc.Database.Insert(name, sourceDb, False)
+                        End If
                     End Using
                 End If
                 defined = CBoxToolsCAD.getBlockDefByBlockName(name, True, True, Doc.Database, tr).IsValid

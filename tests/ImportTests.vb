@@ -47,6 +47,12 @@ Public Class ImportTests
         CadHost.TypeAhead("A1 A3")
         CallPrivate(ui, "CMD_Import_SelectObjectsFromEditor_Click", ui.CMD_Import_SelectObjectsFromEditor, EventArgs.Empty)
         Assert.Equal({"Circle (Axes)", "Line (Walls)"}, Texts(At(tree.Nodes, "Mine").Nodes))
+        ' its line weight 35 is saved and read back
+        Dim saved As String = Path.Combine(Path.GetTempPath, "CBox_" & Guid.NewGuid.ToString("N") & ".DRF")
+        Assert.True(DrawFuncNodeConfig.exportConfigToFileXML(saved, False, tree, ui.PAN_QuickCommands, ""))
+        Dim back As New TORTERIO.TORTERIOTreeView(Nothing, Nothing)
+        Assert.True(DrawFuncNodeConfig.importConfigFromFile(saved, back, Nothing, New TextBox))
+        Assert.Equal(Teigha.DatabaseServices.LineWeight.LineWeight035, DirectCast(At(back.Nodes, "Mine", "Circle (Axes)").Tag, AcScriptObjects_AcadCommandExtended).EntLineweight)
         CadHost.TypeAhead("A3")
         CallPrivate(ui, "MenPop2_ItemImportFromGeom_byLayerAndByObjecttype_Click", Nothing, EventArgs.Empty)
         Assert.Equal("Circle", At(tree.Nodes, "Mine", "Axes").Nodes(0).Text)

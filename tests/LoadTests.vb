@@ -73,6 +73,8 @@ Public Class LoadTests
         Assert.StartsWith("""ASMName"";""isFree""", rows(0))
         Assert.Contains(rows, Function(r) r.StartsWith("""TORTERIO.CBox.AcScriptObjects_CADBLOCK_BlockInsert"";""True"";""CAD"";""CADBLOCK_BlockInsert"";""Insert Block"";"))
         Assert.Equal(3, rows.Length)
+        ' every quoted field stands whole: as many in each row as in the header
+        Assert.All(rows, Sub(r) Assert.Equal(9, Text.RegularExpressions.Regex.Matches(r, """[^""]*""").Count))
         Assert.Contains(shown, Function(t) t.Contains("CBoxModules.csv"))
     End Sub
 

@@ -108,6 +108,10 @@ Public Class RunTests
     <Fact>
     Public Sub BlockFunction_takesTheBlockFromABlockFileOrItsSourceDrawing()
         Dim doc = CadHost.OpenDocument(Nothing)
+        ' a template whose model space holds more than its blocks
+        CBoxToolsCAD.Settings_TemplateDrawing = Path.Combine(Path.GetTempPath, "CBox_" & Guid.NewGuid.ToString("N") & ".dwg")
+        File.WriteAllText(CBoxToolsCAD.Settings_TemplateDrawing, File.ReadAllText(Path.Combine(Cad.DataFolder, "Template.dwg")) & "CIRCLE" & vbLf & "TEXT" & vbLf)
+        Cad.Run("CBox_Command", "Basics\Door")
         Add(Node("Basics"), "D90", New AcScriptObjects_CADBLOCK_BlockInsert With {.BlockName = "D90", .AttDia = False})
         Add(Node("Basics"), "Chair", New AcScriptObjects_CADBLOCK_BlockInsert With {.BlockName = "Chair", .BlockSourceDwgFile = Path.Combine(Cad.DataFolder, "Plan.dwg")})
         Dim output As String = Cad.Run("CBox_Command", "Basics\D90")
@@ -115,8 +119,10 @@ Public Class RunTests
         Assert.Equal(0, Application.GetSystemVariable("ATTDIA"))
         Assert.Contains("Executed: (command ""_.-INSERT"" ""Chair""", Cad.Run("CBox_Command", "Basics\Chair"))
         Using tr = doc.Database.TransactionManager.StartTransaction
-            Assert.NotNull(TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.getBlockDef(tr, doc.Database, "D90", Teigha.DatabaseServices.OpenMode.ForRead))
-            Assert.NotNull(TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.getBlockDef(tr, doc.Database, "Chair", Teigha.DatabaseServices.OpenMode.ForRead))
+            ' a block file is the block; a drawing that defines the block gives just that block
+            Assert.Equal(2, TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.getBlockDef(tr, doc.Database, "D90", Teigha.DatabaseServices.OpenMode.ForRead).Count)
+            Assert.Single(TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.getBlockDef(tr, doc.Database, "Chair", Teigha.DatabaseServices.OpenMode.ForRead))
+            Assert.Single(TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.getBlockDef(tr, doc.Database, "Door", Teigha.DatabaseServices.OpenMode.ForRead))
         End Using
         Add(Node("Basics"), "Nowhere", New AcScriptObjects_CADBLOCK_BlockInsert With {.BlockName = "Nowhere"})
         Assert.Contains("Block 'Nowhere' not found", Cad.Run("CBox_Command", "Basics\Nowhere"))

@@ -134,6 +134,7 @@ Public Class UiTests
         Assert.Equal("Lines", copy.Text)
         CallPrivate(ui, "TREE_DrawFunctions_UCNodeAfterLabelEdit", tree, New NodeLabelEditEventArgs(copy, "Walls"))
         Assert.Equal("Walls", DirectCast(copy.Tag, CBoxBase).UserDef_FunctionName)
+        Assert.Equal("Lines", DirectCast(Node("Basics\Lines").Tag, CBoxBase).UserDef_FunctionName)
         Dim target As TreeNode = Node("HMap Line")
         Dim at As Drawing.Point = tree.PointToScreen(New Drawing.Point(target.Bounds.Left + 2, target.Bounds.Top + 2))
         Dim data As New DataObject
@@ -246,20 +247,21 @@ Public Class UiTests
 
     <Fact>
     Public Sub AddToRibbon_addsARibbonFunction_andItsButtonRunsTheNode()
-        tree.SelectedNode = Node("Basics\Lines")
+        Node("Basics\Lines").Text = "Wall line"
+        tree.SelectedNode = Node("Basics\Wall line")
         Click("MenPop1_ItemAddToRibbon_Click")
-        Dim button As TreeNode = Node("RIBBON\Panel 1\Lines")
-        Assert.Equal("CBOX_COMMAND;Basics\Lines;", DirectCast(button.Tag, AcScriptObjects_AcadCommandExtended).CommandStr)
-        Assert.Contains("Executed: _.LINE\r", Cad.Run("CBox_Command", "RIBBON\Panel 1\Lines"))
-        Assert.Contains(Bricscad.Windows.ComponentManager.Ribbon.Tabs, Function(t) t.Id = "TORTERIO_CBOX_CBOX" AndAlso t.FindPanel("TORTERIO_CBOX_PANEL 1") IsNot Nothing)
+        Dim button As TreeNode = Node("RIBBON\Panel 1\Wall line")
+        Assert.Equal("CBOX_COMMAND;Basics\Wall line;", DirectCast(button.Tag, AcScriptObjects_AcadCommandExtended).CommandStr)
         Dim handlerType As Type = GetType(CBox_CadUserInterface).GetNestedType("CBoxRibbonCommandhandler", BindingFlags.NonPublic)
         Dim handler As Windows.Input.ICommand = DirectCast(Activator.CreateInstance(handlerType), Windows.Input.ICommand)
-        Dim ribbonButton As New Bricscad.Windows.RibbonButton With {.CommandParameter = "CBox_COMMANDX ""Basics/Lines"";"}
+        ' the ribbon's button runs the ribbon function, which runs the node by its path
+        Dim ribbonButton As New Bricscad.Windows.RibbonButton With {.CommandParameter = "CBox_COMMANDX ""RIBBON/Panel 1/Wall line"";"}
         Assert.True(handler.CanExecute(ribbonButton))
         Assert.Contains("Executed: _.LINE\r", Cad.Capture(Sub()
                                                              handler.Execute(ribbonButton)
                                                              CadHost.RunCommand("")
                                                          End Sub))
+        Assert.Contains(Bricscad.Windows.ComponentManager.Ribbon.Tabs, Function(t) t.Id = "TORTERIO_CBOX_CBOX" AndAlso t.FindPanel("TORTERIO_CBOX_PANEL 1") IsNot Nothing)
         ' the ribbon can't be built here (its images need WPF): no rebuild stays pending
         CBox_CadUserInterface.RibbonIsOutdated = False
         Cad.Run("")

@@ -203,13 +203,13 @@ Namespace Bricscad.EditorInput
             RaiseEvent EnteringQuiescentState(Me, EventArgs.Empty)
         End Sub
 
-        Private Function Ask(message As String) As String
+        Private Function Ask(message As String, Optional allowSpaces As Boolean = False) As String
             WriteMessage(vbLf & message)
-            Return StandIn.CadHost.ReadInput()
+            Return StandIn.CadHost.ReadInput(allowSpaces)
         End Function
 
         Public Function GetString(options As PromptStringOptions) As PromptResult
-            Dim answer As String = Ask(options.Message)
+            Dim answer As String = Ask(options.Message, options.AllowSpaces)
             If answer Is Nothing Then Return New PromptResult With {.Status = PromptStatus.Cancel}
             Return New PromptResult With {.Status = PromptStatus.OK, .StringResult = answer}
         End Function

@@ -13,7 +13,8 @@ Namespace StandIn
 
         Friend Shared ReadOnly Queue As New Queue(Of String)
         Friend Shared RunningCommand As String = ""
-        Private Shared ReadOnly pPending As New Queue(Of String)
+        ''' <summary>The rest of the running command's macro, its answers not read yet; Nothing when none is left.</summary>
+        Private Shared pPending As String = Nothing
         Private Shared ReadOnly pTyped As New BlockingCollection(Of String)
         Private Shared ReadOnly pCommands As New Dictionary(Of String, MethodInfo)(StringComparer.OrdinalIgnoreCase)
         Private Shared ReadOnly pApps As New List(Of IExtensionApplication)
@@ -100,10 +101,22 @@ Namespace StandIn
             Next
         End Sub
 
-        ''' <summary>The next answer for a prompt: the rest of a queued macro first, then a typed line.</summary>
-        Friend Shared Function ReadInput() As String
-            If pPending.Count > 0 Then
-                Dim answer As String = pPending.Dequeue
+        ''' <summary>
+        ''' The next answer for a prompt: the rest of the running macro first, up to ";" or a line
+        ''' end (Enter), or a space outside quotes unless the prompt allows spaces; then a typed line.
+        ''' </summary>
+        Friend Shared Function ReadInput(allowSpaces As Boolean) As String
+            If pPending IsNot Nothing Then
+                Dim inQuotes As Boolean = False
+                Dim cut As Integer = 0
+                While cut < pPending.Length
+                    Dim c As Char = pPending(cut)
+                    If c = """"c Then inQuotes = Not inQuotes
+                    If c = ";"c OrElse c = vbCr(0) OrElse c = vbLf(0) OrElse (c = " "c AndAlso Not inQuotes AndAlso Not allowSpaces) Then Exit While
+                    cut += 1
+                End While
+                Dim answer As String = pPending.Substring(0, cut)
+                pPending = If(cut < pPending.Length, pPending.Substring(cut + 1), Nothing)
                 Write(answer & vbLf)
                 Return answer
             End If
@@ -124,8 +137,8 @@ Namespace StandIn
         End Function
 
         ''' <summary>
-        ''' Runs a command line: a registered command with the rest as its answers (";", a line end
-        ''' and a space outside quotes are Enter), the runner's SELECT (the pickfirst selection by
+        ''' Runs a command line: a registered command with the rest as its answers (read by
+        ''' ReadInput), the runner's SELECT (the pickfirst selection by
         ''' handles), or else echoes it as executed. Then what the command queued runs.
         ''' </summary>
         Public Shared Sub RunCommand(macro As String)
@@ -136,9 +149,8 @@ Namespace StandIn
             If name.Equals("SELECT", StringComparison.OrdinalIgnoreCase) Then
                 Application.DocumentManager.MdiActiveDocument.Editor.SetImpliedSelection(rest)
             ElseIf pCommands.ContainsKey(name) Then
-                For Each answer As String In SplitAnswers(rest.TrimEnd(vbCr(0), vbLf(0), ";"c))
-                    pPending.Enqueue(answer)
-                Next
+                pPending = rest.TrimEnd(vbCr(0), vbLf(0), ";"c)
+                If pPending.Length = 0 Then pPending = Nothing
                 RunningCommand = name
                 Try
                     pCommands(name).Invoke(Nothing, Nothing)
@@ -146,7 +158,7 @@ Namespace StandIn
                     Write(vbLf & "Exception in command " & name & ": " & ex.InnerException.ToString & vbLf)
                 Finally
                     RunningCommand = ""
-                    pPending.Clear()
+                    pPending = Nothing
                 End Try
                 Application.DocumentManager.MdiActiveDocument.RaiseCommandEnded(name)
             ElseIf text.Trim.Length > 0 Then
@@ -154,24 +166,6 @@ Namespace StandIn
             End If
             RunQueued()
         End Sub
-
-        Private Shared Function SplitAnswers(rest As String) As List(Of String)
-            Dim answers As New List(Of String)
-            If rest.Length = 0 Then Return answers
-            Dim current As String = ""
-            Dim inQuotes As Boolean = False
-            For Each c As Char In rest
-                If c = """"c Then inQuotes = Not inQuotes
-                If c = ";"c OrElse c = vbCr(0) OrElse c = vbLf(0) OrElse (c = " "c AndAlso Not inQuotes) Then
-                    answers.Add(current)
-                    current = ""
-                Else
-                    current &= c
-                End If
-            Next
-            answers.Add(current)
-            Return answers
-        End Function
 
         ''' <summary>Runs what SendStringToExecute queued; with the queue empty the drawing is quiescent and idle.</summary>
         Private Shared Sub RunQueued()

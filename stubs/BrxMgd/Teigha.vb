@@ -117,9 +117,29 @@ Namespace Teigha.DatabaseServices
         ByBlock = -2
         ByLayer = -1
         LineWeight000 = 0
+        LineWeight005 = 5
+        LineWeight009 = 9
+        LineWeight013 = 13
+        LineWeight015 = 15
+        LineWeight018 = 18
+        LineWeight020 = 20
         LineWeight025 = 25
+        LineWeight030 = 30
+        LineWeight035 = 35
+        LineWeight040 = 40
         LineWeight050 = 50
+        LineWeight053 = 53
+        LineWeight060 = 60
+        LineWeight070 = 70
+        LineWeight080 = 80
+        LineWeight090 = 90
         LineWeight100 = 100
+        LineWeight106 = 106
+        LineWeight120 = 120
+        LineWeight140 = 140
+        LineWeight158 = 158
+        LineWeight200 = 200
+        LineWeight211 = 211
     End Enum
 
     Public Structure Transparency
@@ -411,13 +431,17 @@ Namespace Teigha.DatabaseServices
         Public Sub CloseInput(closeFile As Boolean)
         End Sub
 
-        ''' <summary>Copies the definition of BlockName from Source into this drawing, as a block of that name.</summary>
+        ''' <summary>Copies the model space of Source into this drawing as a block named BlockName (a drawing inserted as a block).</summary>
         Public Function Insert(blockName As String, source As Database, preserveSourceDatabase As Boolean) As ObjectId
-            Dim src As BlockTableRecord = Nothing
-            If Not source.BlockTableObj.Records.TryGetValue(blockName, src) Then
-                ' a whole drawing inserted as a block: its model space
-                src = source.BlockTableObj.Records(BlockTableRecord.ModelSpace)
-            End If
+            Return CopyBlock(source.BlockTableObj.Records(BlockTableRecord.ModelSpace), blockName, source)
+        End Function
+
+        ''' <summary>Copies the block SourceBlockName of Source into this drawing as a block named DestinationBlockName.</summary>
+        Public Function Insert(sourceBlockName As String, destinationBlockName As String, source As Database, preserveSourceDatabase As Boolean) As ObjectId
+            Return CopyBlock(source.BlockTableObj.Records(sourceBlockName), destinationBlockName, source)
+        End Function
+
+        Private Function CopyBlock(src As BlockTableRecord, blockName As String, source As Database) As ObjectId
             If BlockTableObj.Records.ContainsKey(blockName) Then Return BlockTableObj.Records(blockName).ObjectId
             Dim rec As BlockTableRecord = AddBlock(blockName)
             rec.IsDynamicBlock = src.IsDynamicBlock

@@ -113,14 +113,28 @@ Namespace TORTERIO
             Node.BeginEdit()
         End Sub
 
-        ''' <summary>A copy of the node and its subtree, beside it.</summary>
+        ''' <summary>A copy of the node and its subtree, beside it; each copied node gets its own copy of its function.</summary>
         Public Sub copyNode(Node As TreeNode)
             If Not EditMode Then Return
             Dim copy As TreeNode = DirectCast(Node.Clone, TreeNode)
+            copyTags(copy)
             Dim siblings As TreeNodeCollection = If(Node.Parent Is Nothing, Nodes, Node.Parent.Nodes)
             siblings.Insert(Node.Index + 1, copy)
             SelectedNode = copy
             ItemsChanged()
+        End Sub
+
+        ''' <summary>Each Tag of the subtree replaced by a copy, read back through an XmlSerializer of its own type as a saved configuration is.</summary>
+        Private Shared Sub copyTags(Node As TreeNode)
+            If Node.Tag IsNot Nothing Then
+                Dim serializer As New Xml.Serialization.XmlSerializer(Node.Tag.GetType)
+                Dim text As New IO.StringWriter
+                serializer.Serialize(text, Node.Tag)
+                Node.Tag = serializer.Deserialize(New IO.StringReader(text.ToString))
+            End If
+            For Each child As TreeNode In Node.Nodes
+                copyTags(child)
+            Next
         End Sub
 
         Public Sub delNode(Node As TreeNode)
