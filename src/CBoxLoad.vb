@@ -227,11 +227,14 @@ Public Class CBoxLoad
                                 Dim tDoc As Document = Application.DocumentManager.MdiActiveDocument
                                 Dim tTimeStart As Date = Now
                                 ' Skipping uses a prefix match on FullPath: after an IF node
-                                ' returns False, every later queued node whose path starts with
-                                ' that node's path is ignored. The first node outside the prefix
-                                ' runs and clears the marker.
-                                If Not String.IsNullOrWhiteSpace(pLastNodePath_IF_FALSE) AndAlso tTreeNode.FullPath.StartsWith(pLastNodePath_IF_FALSE) Then
+                                ' returns False, every later queued node below that node's path
+                                ' is ignored. The first node outside the prefix runs and clears
+                                ' the marker.
+                                If Not String.IsNullOrWhiteSpace(pLastNodePath_IF_FALSE) AndAlso tTreeNode.FullPath.StartsWith(pLastNodePath_IF_FALSE & tTreeNode.TreeView.PathSeparator) Then
                                     Debug.Print("Node ignored: " & tTreeNode.FullPath)
+                                    ' A skipped node did not run, so it is not announced as finished.
+                                    pDrawFunc = Nothing
+                                    Exit Try
                                 Else
                                     tTreeNode.EnsureVisible()
                                     tTreeNode.TreeView.SelectedNode = tTreeNode ' needed for further processing of SHIFT-CLick (multiselection)
@@ -1255,7 +1258,7 @@ Public Class CBoxLoad
             While tFullPathStr.EndsWith(vbCrLf)
                 tFullPathStr = Mid(tFullPathStr, 1, tFullPathStr.Length - vbCrLf.Length)
             End While
-            While tFullPathStr.EndsWith("""")
+            While tFullPathStr.EndsWith("""") OrElse tFullPathStr.EndsWith("\")
                 tFullPathStr = Mid(tFullPathStr, 1, tFullPathStr.Length - 1)
             End While
             Dim tNodePathStrs() As String = tFullPathStr.Split("\"c)
@@ -1373,7 +1376,7 @@ Public Class CBoxLoad
                             ' Only types whose direct base class is CBoxBase are listed. A type
                             ' whose instance cannot be created or read is skipped without a
                             ' message.
-                            If tType.BaseType.Equals(GetType(CBoxBase)) Then
+                            If GetType(CBoxBase).Equals(tType.BaseType) Then
                                 Try
 
                                     Dim tFuncBase As CBoxBase = CType(tAsm.CreateInstance(tType.FullName), CBoxBase)

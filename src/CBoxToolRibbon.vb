@@ -279,6 +279,7 @@ Namespace TORTERIO.CBox
                                 End If
 
                             Catch ex As Exception
+                                Success = False
 
                             Finally
                                 If srMF IsNot Nothing Then
@@ -570,6 +571,7 @@ Namespace TORTERIO.CBox
 
                 Catch ex As Exception
                     MessageAdd2("File '" & FullFileName & "' exists, error creating BAK (DRK/DRFK) from that / Datei existiert, es konnte aus dieser Datei keine BAK(DRK/DRFK)-Datei erstellt werden. Function cancelled!", ex, MsgTypes.MsgError, False, Nothing)
+                    futureSuccess = False
                 End Try
             End If
 
@@ -660,7 +662,8 @@ Namespace TORTERIO.CBox
 
                                         For Each nodeXMLStr As String In DrawFuncConfig.DrawFuncNodes
                                             Dim myNode As DrawFuncNode = DrawFuncNode.getDeSerialized(nodeXMLStr)
-                                            myNode.addNodeToTree(TreeView, QCPanel)
+                                            ' An entry that can't be read is left out.
+                                            If myNode IsNot Nothing Then myNode.addNodeToTree(TreeView, QCPanel)
                                         Next
 
                                         ' An empty or missing template path falls back to the

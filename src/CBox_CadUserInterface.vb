@@ -209,8 +209,8 @@ Public Class CBox_CadUserInterface
           newitem.LargeImage = getImage(ImgFilenameLarge)
         Else
           newitem.ImagePath = ""
-          newitem.Image = Nothing
-          newitem.LargeImage = Nothing
+          newitem.Image = getImage(ImgSmall)
+          newitem.LargeImage = getImage(ImgLarge)
         End If
         ' Example: FullPath "Ribbon\Walls\Door" becomes CBox_COMMANDX "Ribbon/Walls/Door"; whose
         ' quoted path the command handler passes to CBox_CommandFromPath.
@@ -254,8 +254,9 @@ Public Class CBox_CadUserInterface
   Private Shared Function getImage(ByRef ImageFileName As String) As System.Windows.Media.Imaging.BitmapImage
     Dim myBmpImg As System.Windows.Media.Imaging.BitmapImage = Nothing
     If Not String.IsNullOrEmpty(ImageFileName) Then
-      Dim myImage As System.Drawing.Image = Image.FromFile(ImageFileName)
-      myBmpImg = getImage(myImage)
+      Using myImage As System.Drawing.Image = Image.FromFile(ImageFileName)
+        myBmpImg = getImage(myImage)
+      End Using
     End If
     Return myBmpImg
   End Function

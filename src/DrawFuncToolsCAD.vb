@@ -42,7 +42,7 @@ Namespace TORTERIO.CBox
                 Dim wDB As Database = Nothing
                 Try
                     wDB = New Database(False, True)
-                    wDB.ReadDwgFile(DwgFileName, IO.FileShare.Inheritable, False, Nothing)
+                    wDB.ReadDwgFile(DwgFileName, IO.FileShare.Read, False, Nothing)
                     wDB.CloseInput(True)
 
                     ' A file saved without a preview gives Nothing here, and the result then stays
@@ -1750,6 +1750,7 @@ Namespace TORTERIO.CBox
 
                                     For Each wItmStr As String In DFCfg.DrawFuncNodes
                                         Dim wDeserialized As DrawFuncNode = DrawFuncNode.getDeSerialized(wItmStr)
+                                        If wDeserialized Is Nothing Then Continue For
                                         wDeserialized.NodeFullPath = wNmf & DestTree.PathSeparator & wDeserialized.NodeFullPath
                                         wDeserialized.addNodeToTree(DestTree, Nothing)
                                     Next
@@ -1826,7 +1827,8 @@ Namespace TORTERIO.CBox
                                         wNewNode.Tag = wAcFunc
                                         If wAcFunc.BlockName.Trim.Length > 0 AndAlso wAcFunc.TreeIconImage IsNot Nothing Then
                                             ' Nur für Icon auf knoten
-                                            Call DestTree.addToImgList(wAcFunc.TreeIconImage, Nothing)
+                                            wNewNode.ImageIndex = DestTree.addToImgList(wAcFunc.TreeIconImage, Nothing)
+                                            wNewNode.SelectedImageIndex = wNewNode.ImageIndex
                                         End If
                                     Next
                                 End If

@@ -258,7 +258,7 @@ Partial Public Class UC_CBoxMain
         If (CBoxLoad.CBoxPaletteSet.Dock = Bricscad.Windows.DockSides.None) Then
             Exit Sub
         Else
-            Dim lOldDockSide As Bricscad.Windows.DockSides = CBoxLoad.CBoxPaletteSet.DockEnabled
+            Dim lOldDockSide As Bricscad.Windows.DockSides = CBoxLoad.CBoxPaletteSet.Dock
             CBoxLoad.CBoxPaletteSet.Dock = lOldDockSide
         End If
 

@@ -140,9 +140,9 @@ Partial Public Class UC_CBoxMain
                                 TXT_TemplateDrawing.Text) = True Then
 
                                 Dim strCurrConfigDisp As String = sgd.FileName
+                                If bConfigChangeAttached Then UnsavedChangesExist = False
                                 'change the config-file
                                 If Not COMB_ConfigCurrentAndHistory.Text = strCurrConfigDisp AndAlso bConfigChangeAttached Then
-                                    UnsavedChangesExist = False
                                     COMB_FullFileNameChanged(strCurrConfigDisp)
                                 End If
                             End If

@@ -153,6 +153,7 @@ Partial Public Class UC_CBoxMain
                 End If
 
             Catch ex As Exception
+                TORTERIOMessaging.MessageAdd2("Error running the drawing function / Fehler beim Ausführen der Zeichenfunktion.", ex, TORTERIOMessaging.MsgTypes.All, True, Nothing)
             Finally
                 doSysVarRestore()
                 Me.Enabled = True

@@ -36,9 +36,9 @@ Partial Public Class UC_CBoxMain
         End If
 
         Try
-            ' The address, subject and body go unencoded after "mailto: ". If starting the mail
+            ' Subject and body are URL-encoded after "mailto: ". If starting the mail
             ' program fails in any way, the address is shown so the user can write manually.
-            url = Recipient & "?subject=" & sSubject & "&body=" & sBody
+            url = Recipient & "?subject=" & Uri.EscapeDataString(sSubject) & "&body=" & Uri.EscapeDataString(sBody)
             Process.Start("mailto: " & url)
         Catch ex As Exception
             If CBoxBase.LanguageCodeShort.ToUpper.StartsWith("DE") = True Then
@@ -178,6 +178,9 @@ Partial Public Class UC_CBoxMain
 
             End If
 
+        Else
+            ' The display time is over.
+            pToolTip.Hide(TREE_AcScriptModulesLoaded)
         End If
 
 

@@ -20,6 +20,13 @@ Public Class FileTests
         Return target
     End Function
 
+    ''' <summary>A copy of a data configuration whose first entry can't be read.</summary>
+    Private Function WithUnreadableEntry(ByVal DataFile As String, ByVal Name As String) As String
+        Dim target As String = Path.Combine(folder, Name)
+        File.WriteAllText(target, File.ReadAllText(Path.Combine(Cad.DataFolder, DataFile)).Replace("<DrawFuncNodes>", "<DrawFuncNodes><DrawFuncNode>not xml</DrawFuncNode>"))
+        Return target
+    End Function
+
     <Fact>
     Public Sub OpenDialog_loadsTheFile_andPutsItFirstInTheHistory()
         Dim a As String = Copy("Start.DRF", "A.DRF")
@@ -66,6 +73,14 @@ Public Class FileTests
         Assert.Equal(File.ReadAllText(Path.Combine(Cad.DataFolder, "Start.DRF")), File.ReadAllText(Path.Combine(folder, "Save.DRK")))
         ui.CMD_DrawFunc_SaveTree_Click(Nothing, Nothing)
         Assert.Contains("Added", File.ReadAllText(Path.Combine(folder, "Save.DRK")))
+        ' a backup that can't be made cancels the save: the file stays as it was
+        File.Delete(Path.Combine(folder, "Save.DRK"))
+        Directory.CreateDirectory(Path.Combine(folder, "Save.DRK"))
+        ui.TREE_DrawFunctions.Nodes.Add("Not saved")
+        ui.UnsavedChangesExist = True
+        Assert.Contains("error creating BAK", Messages(Sub() ui.CMD_DrawFunc_SaveTree_Click(Nothing, Nothing)))
+        Assert.DoesNotContain("Not saved", File.ReadAllText(a))
+        Assert.True(ui.UnsavedChangesExist)
     End Sub
 
     <Fact>
@@ -92,6 +107,9 @@ Public Class FileTests
         Dim basics As TreeNode = ui.TREE_DrawFunctions.Nodes("Basics")
         CallPrivate(ui, "TREE_DrawFunctions_UCTreeViewDropGot_FileSystem", basics, {Path.Combine(Cad.DataFolder, "Missing.DRF")})
         Assert.Equal("Survey", basics.Nodes("Other").Nodes("Survey").Text)
+        ' an entry that can't be read is left out, the others are added
+        CallPrivate(ui, "TREE_DrawFunctions_UCTreeViewDropGot_FileSystem", basics, {WithUnreadableEntry("Start.DRF", "Dropped.DRF")})
+        Assert.Equal("Lines", basics.Nodes("Basics").Nodes("Lines").Text)
     End Sub
 
     <Fact>
@@ -134,5 +152,8 @@ Public Class FileTests
         Dim good As String = Copy("Start.DRF", "Twice.DRF")
         Assert.True(DrawFuncNodeConfig.importConfigFromFile(good, tree, Nothing, box))
         Assert.False(DrawFuncNodeConfig.importConfigFromFile(good.ToLower.Replace("twice", "TWICE"), tree, Nothing, box))
+        ' an entry that can't be read is left out, the others are read
+        Assert.True(DrawFuncNodeConfig.importConfigFromFile(WithUnreadableEntry("Start.DRF", "OneBad.DRF"), tree, Nothing, box))
+        Assert.Equal("HMap Line", tree.Nodes("HMap Line").Text)
     End Sub
 End Class

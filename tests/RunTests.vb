@@ -141,9 +141,12 @@ Public Class RunTests
         Dim checks As TreeNode = ui.TREE_DrawFunctions.Nodes.Add("Checks", "Checks")
         Dim ifNode As TreeNode = Add(checks, "If", New TestModuleIf)
         Add(ifNode, "Skipped", New AcScriptObjects_AcadCommandExtended With {.CommandStr = "_.ARC"})
+        ' a sibling whose name begins with the IF's name is not below it
+        Add(checks, "If not below", New AcScriptObjects_AcadCommandExtended With {.CommandStr = "_.ELLIPSE"})
         Add(checks, "After", New AcScriptObjects_AcadCommandExtended With {.CommandStr = "_.CIRCLE"})
         Dim output As String = Drag(checks)
         Assert.DoesNotContain("_.ARC", output)
+        Assert.Contains("Executed: _.ELLIPSE", output)
         Assert.Contains("Executed: _.CIRCLE", output)
     End Sub
 
