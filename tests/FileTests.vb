@@ -22,8 +22,8 @@ Public Class FileTests
 
     ''' <summary>A copy of a data configuration whose first entry can't be read.</summary>
     Private Function WithUnreadableEntry(ByVal DataFile As String, ByVal Name As String) As String
-        Dim target As String = Path.Combine(folder, Name)
-        File.WriteAllText(target, File.ReadAllText(Path.Combine(Cad.DataFolder, DataFile)).Replace("<DrawFuncNodes>", "<DrawFuncNodes><DrawFuncNode>not xml</DrawFuncNode>"))
+        Dim target As String = Copy(DataFile, Name)
+        File.WriteAllText(target, File.ReadAllText(target).Replace("<DrawFuncNodes>", "<DrawFuncNodes><DrawFuncNode>not xml</DrawFuncNode>"))
         Return target
     End Function
 
