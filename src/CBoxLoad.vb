@@ -1098,7 +1098,7 @@ Public Class CBoxLoad
             If MessagesErrOccured(lastMsgID) Then MessagesShow(lastMsgID, MsgTypes.All, Nothing, False, False, False)
         End Sub
         <Teigha.Runtime.CommandMethod("CBox_UnDock")> _
-        Public Shared Sub HMapUnDock()
+        Public Shared Sub CBoxUnDock()
 
             TORTERIOAcConn.PaletteSetUnDock(pCBoxPaletteSet)
 
@@ -1439,7 +1439,7 @@ Public Class CBoxLoad
         End Sub
 
         <Teigha.Runtime.CommandMethod("CBox_ConfigSaveRequest", Teigha.Runtime.CommandFlags.UsePickSet Or Teigha.Runtime.CommandFlags.Session)> _
-        Public Shared Sub CBox_ConfigFileOverwriteDisable()
+        Public Shared Sub CBox_ConfigSaveRequest()
             Dim tPromptText As String = ""
             If CBoxBase.LanguageCodeShort.ToUpper.StartsWith("DE") Then
                 tPromptText = "Abfrage für 'Config Sichern' bei AutoCAD beenden (0 keine Abfrage=Änderungen gehen verloren!!!     1 abfragen/Vorgabe)."
@@ -1467,7 +1467,7 @@ Public Class CBoxLoad
         End Sub
 
         <Teigha.Runtime.CommandMethod("CBoxInternal_ShowLoadtime")> _
-        Public Shared Sub CBoxInternal_ShowLoadtime3()
+        Public Shared Sub CBoxInternal_ShowLoadtime()
             Dim lastMsgID As Long = MessagesLastID(MsgTypes.All)
 
             pCBoxMainUI.showLoadtimes(3)

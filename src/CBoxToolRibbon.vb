@@ -508,14 +508,14 @@ Namespace TORTERIO.CBox
 #Region "addItem"
 
         Public Function addItem(ByRef Item As DrawFuncNode, ByRef QCPanel As Panel) As Integer
-            Dim num As Integer
+            Dim ctlIndex As Integer
 
             If (Not QCPanel Is Nothing) Then
-                num = -1
-                ' Every control in the panel must be a Button, since For Each casts each one. num
+                ctlIndex = -1
+                ' Every control in the panel must be a Button, since For Each casts each one. ctlIndex
                 ' is the control's index in QCPanel.Controls.
                 For Each ctl As Button In QCPanel.Controls
-                    num += 1
+                    ctlIndex += 1
 
                     If (ctl.Tag IsNot Nothing) Then
                         If (TypeOf ctl.Tag Is Windows.Forms.TreeNode) Then
@@ -524,7 +524,7 @@ Namespace TORTERIO.CBox
                             ' first button whose node has the same full path gives its index.
                             If (tn.TreeView IsNot Nothing) Then
                                 If (CType(ctl.Tag, TreeNode).FullPath = Item.NodeFullPath) Then
-                                    Item.NodeOnTsItem = num
+                                    Item.NodeOnTsItem = ctlIndex
                                     Exit For
                                 End If
                             End If

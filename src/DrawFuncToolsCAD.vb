@@ -1125,15 +1125,15 @@ Namespace TORTERIO.CBox
                         If (Not (wNewNode.ImageIndex >= 0)) AndAlso (Not (wNewNode.TreeView.ImageList Is Nothing)) Then
                             If (Not (wImage Is Nothing)) AndAlso (wImage.Count > 0) Then
                                 Dim wISHTV As TORTERIO.TORTERIOTreeView = TryCast(DestTreeControl, TORTERIO.TORTERIOTreeView)
-                                Dim wNewSiz As Integer = 0
+                                Dim wNewImgIndex As Integer = 0
                                 If (Not (wISHTV Is Nothing)) Then
-                                    wNewSiz = wISHTV.addToImgList(wImage(0), wImage(1))
+                                    wNewImgIndex = wISHTV.addToImgList(wImage(0), wImage(1))
                                 Else
                                     wNewNode.TreeView.ImageList.Images.Add(wImage(0))
-                                    wNewSiz = wNewNode.TreeView.ImageList.Images.Count - 1
+                                    wNewImgIndex = wNewNode.TreeView.ImageList.Images.Count - 1
                                 End If
-                                wNewNode.ImageIndex = wNewSiz
-                                wNewNode.SelectedImageIndex = wNewSiz
+                                wNewNode.ImageIndex = wNewImgIndex
+                                wNewNode.SelectedImageIndex = wNewImgIndex
                             End If
                         End If
                     Else
@@ -1244,15 +1244,15 @@ Namespace TORTERIO.CBox
                         If (Not (wNewNode.ImageIndex >= 0)) AndAlso (Not (wNewNode.TreeView.ImageList Is Nothing)) Then
                             If (Not (wImage Is Nothing)) AndAlso (wImage.Count > 0) Then
                                 Dim wISHTV As TORTERIO.TORTERIOTreeView = TryCast(DestTreeControl, TORTERIO.TORTERIOTreeView)
-                                Dim wNewSiz As Integer = 0
+                                Dim wNewImgIndex As Integer = 0
                                 If (Not (wISHTV Is Nothing)) Then
-                                    wNewSiz = wISHTV.addToImgList(wImage(0), wImage(1))
+                                    wNewImgIndex = wISHTV.addToImgList(wImage(0), wImage(1))
                                 Else
                                     wNewNode.TreeView.ImageList.Images.Add(wImage(0))
-                                    wNewSiz = wNewNode.TreeView.ImageList.Images.Count - 1
+                                    wNewImgIndex = wNewNode.TreeView.ImageList.Images.Count - 1
                                 End If
-                                wNewNode.ImageIndex = wNewSiz
-                                wNewNode.SelectedImageIndex = wNewSiz
+                                wNewNode.ImageIndex = wNewImgIndex
+                                wNewNode.SelectedImageIndex = wNewImgIndex
                             End If
                         End If
                     Else

@@ -135,7 +135,7 @@ Partial Public Class UC_CBoxMain
 
 
         'Display the tooltip after the initial delay.
-        pToolTipTimer.Interval = pToolTop_initialDelay
+        pToolTipTimer.Interval = pToolTip_initialDelay
         pToolTipTimer.Start()
 
     End Sub
@@ -154,7 +154,7 @@ Partial Public Class UC_CBoxMain
         pToolTipTimer.Stop()
 
         'Handle the initial delay event.
-        If pToolTipTimer.Interval = pToolTop_initialDelay Then
+        If pToolTipTimer.Interval = pToolTip_initialDelay Then
 
             'If the mouse is not over the same node that requested the tooltip then don't 
             'display the tooltip.
@@ -497,7 +497,7 @@ Partial Public Class UC_CBoxMain
         ' DrawFuncs aus Geometrie erzeugen 
         ' </Zweck>
 
-        Dim last_DWG_id As Long = MessagesLastID(MsgTypes.MsgArea_UC_main)
+        Dim lastMsgID As Long = MessagesLastID(MsgTypes.MsgArea_UC_main)
 
         Try
 
@@ -515,9 +515,9 @@ Partial Public Class UC_CBoxMain
             End If
         End Try
 
-        If MessagesLastID(MsgTypes.MsgArea_UC_main) > last_DWG_id Then
+        If MessagesLastID(MsgTypes.MsgArea_UC_main) > lastMsgID Then
             'show messages: IDDs with anz=0 are not shown!?
-            MessagesShow(last_DWG_id, MsgTypes.MsgArea_UC_main, Nothing, False, False, False)
+            MessagesShow(lastMsgID, MsgTypes.MsgArea_UC_main, Nothing, False, False, False)
         End If
 
     End Sub
@@ -525,7 +525,7 @@ Partial Public Class UC_CBoxMain
     Private Sub MenPop2_ItemImportFromGeom_byLayerAndByObjecttype_Click(sender As Object, e As EventArgs) Handles MenPop2_ItemImportFromGeom_byLayerAndByObjecttype.Click
 
 
-        Dim last_DWG_id As Long = MessagesLastID(MsgTypes.MsgArea_UC_main)
+        Dim lastMsgID As Long = MessagesLastID(MsgTypes.MsgArea_UC_main)
 
 
         Try
@@ -543,9 +543,9 @@ Partial Public Class UC_CBoxMain
             End If
         End Try
 
-        If MessagesLastID(MsgTypes.MsgArea_UC_main) > last_DWG_id Then
+        If MessagesLastID(MsgTypes.MsgArea_UC_main) > lastMsgID Then
             'show messages: IDDs with anz=0 are not shown!?
-            MessagesShow(last_DWG_id, MsgTypes.MsgArea_UC_main, Nothing, False, False, False)
+            MessagesShow(lastMsgID, MsgTypes.MsgArea_UC_main, Nothing, False, False, False)
         End If
 
 

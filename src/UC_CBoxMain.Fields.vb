@@ -10,7 +10,7 @@ Partial Public Class UC_CBoxMain
     'Required by the Control Designer
 
     '---------------------------------------------------------------------------
-    Private pUnsavedModifcationssExist As Boolean = False
+    Private pUnsavedModificationsExist As Boolean = False
     Private pIsDebugMode As Boolean = False
     Private pPaletteSizeWithDetails As Integer = -1
     Private pPaletteSizeWithoutDetails As Integer = -1

@@ -14,7 +14,7 @@ Partial Public Class UC_CBoxMain
 
 
 #Region "Form Load"
-    Private Sub UC_DrawFuncsMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub UC_CBoxMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         PAN_unused.Visible = False
         Tree_AcScriptModule_initialize()
 
@@ -176,10 +176,10 @@ Partial Public Class UC_CBoxMain
 #Region "Public Access Methods, Properties"
     Public Property UnsavedChangesExist() As Boolean
         Get
-            Return pUnsavedModifcationssExist
+            Return pUnsavedModificationsExist
         End Get
         Set(ByVal value As Boolean)
-            pUnsavedModifcationssExist = value
+            pUnsavedModificationsExist = value
         End Set
     End Property
     Public ReadOnly Property TreeDrawFunctions() As TORTERIOTreeView
@@ -191,7 +191,7 @@ Partial Public Class UC_CBoxMain
 #End Region
 
 #Region "MainScreen_SizeChanged, SPLCONT_DrawFuncMain, SPLCONT_DrawFuncDetails"
-    Private Sub PAN_DrawFuncsMain_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SPLCONT_DrawFuncMain.SplitterMoved
+    Private Sub SPLCONT_DrawFuncMain_SplitterMoved(ByVal sender As Object, ByVal e As System.EventArgs) Handles SPLCONT_DrawFuncMain.SplitterMoved
         If isLoading Then Return
 
 
@@ -507,7 +507,7 @@ Partial Public Class UC_CBoxMain
     End Sub
 
 
-    Private Sub COMB_ConfigCurrentAndHistory_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles COMB_ConfigCurrentAndHistory.TextChanged
+    Private Sub COMB_ConfigCurrentAndHistory_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles COMB_ConfigCurrentAndHistory.TextChanged
         If pCOMBListUpdating = True Then Exit Sub
 
         Dim lSelectedConfig As String = COMB_ConfigCurrentAndHistory.Text.Trim

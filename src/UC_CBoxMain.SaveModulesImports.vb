@@ -677,8 +677,8 @@ Partial Public Class UC_CBoxMain
         ' A node dragged from the module list is copied into the tree. A node from any other tree
         ' is moved.
         If e.Data.GetDataPresent("System.Windows.Forms.TreeNode", False) Then
-            Dim pTree As TreeNode = CType(e.Data.GetData("System.Windows.Forms.TreeNode"), TreeNode)
-            If pTree.TreeView.Name = TREE_AcScriptModulesLoaded.Name Then
+            Dim pNode As TreeNode = CType(e.Data.GetData("System.Windows.Forms.TreeNode"), TreeNode)
+            If pNode.TreeView.Name = TREE_AcScriptModulesLoaded.Name Then
                 e.Effect = DragDropEffects.Copy
             Else
                 e.Effect = DragDropEffects.Move

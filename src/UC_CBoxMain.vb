@@ -73,7 +73,7 @@ Partial Public Class UC_CBoxMain
     ''' </summary>
     Private Shared pSysVar_DYNMODE As Integer
 
-    Private Const pToolTop_initialDelay As Integer = 700
+    Private Const pToolTip_initialDelay As Integer = 700
     Private Const pToolTip_maxDisplayTime As Integer = 5000
     Private pToolTipNode As TreeNode
 
