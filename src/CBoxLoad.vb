@@ -531,7 +531,7 @@ Public Class CBoxLoad
     End Sub
 
     Private Shared Sub PaletteSetDockSET(ByRef PalSet As PaletteSet, ByVal DocSide As Bricscad.Windows.DockSides)
-        PalSet.DockEnabled = CType(CType(DockSides.Left, Int32) Or CType(DockSides.Top, Int32), DockSides)
+        PalSet.DockEnabled = DockSides.Left Or DockSides.Top
         PalSet.Dock = DocSide
     End Sub
 
@@ -746,10 +746,6 @@ Public Class CBoxLoad
 
                 tPosCounter = tPosCounter + 1
 
-                Dim tReturn As Boolean = False
-                Dim tInitUIError As Boolean
-                Dim tExceptionOBJ As Exception
-
                 If pCBoxPaletteSet Is Nothing Then
 
                     Try
@@ -768,9 +764,8 @@ Public Class CBoxLoad
                             My.Settings.UCMainFirstStart = False
                             My.Settings.Save()
                         End If
-                        ' Docking is limited to the left and top sides. The enum values are
-                        ' combined through Int32 because the flags are Or-ed as integers.
-                        pCBoxPaletteSet.DockEnabled = CType(CType(DockSides.Left, Int32) Or CType(DockSides.Top, Int32), DockSides)
+                        ' Docking is limited to the left and top sides.
+                        pCBoxPaletteSet.DockEnabled = DockSides.Left Or DockSides.Top
                         pCBoxMainUI.setAvailFunctions(pAssembliesInstalled)
 
 
@@ -819,7 +814,7 @@ Public Class CBoxLoad
                                         ' GetExportedTypes forces the module's types to load. A
                                         ' module whose types fail to load is silently left out of
                                         ' the list.
-                                        Dim MyTypes() As System.Type = tAsm.GetExportedTypes()
+                                        tAsm.GetExportedTypes()
 
                                         pAssembliesInstalled.Add(tAsm)
                                     Catch ex As Exception
@@ -1031,10 +1026,6 @@ Public Class CBoxLoad
 
             Dim lastMsgID As Long = MessagesLastID(MsgTypes.All)
             If isRegistered Then
-                Dim tReturn As Boolean = False
-                Dim tInitUIError As Boolean
-                Dim tExceptionOBJ As Exception
-
                 If pCBoxPaletteSet Is Nothing Then CBoxInitialize.InitializeValues_UserInterface()
 
                 If Not pCBoxPaletteSet Is Nothing AndAlso Not pCBoxPaletteSet.IsDisposed Then
@@ -1310,7 +1301,6 @@ Public Class CBoxLoad
         Public Shared Sub CBoxDrawFuncsFromDWGFiles()
             Dim lastMsgID As Long = MessagesLastID(MsgTypes.All)
 
-            Dim pSelImportFolder As String = ""
             Dim fldrBrowseDialog As New Windows.Forms.FolderBrowserDialog
             fldrBrowseDialog.ShowNewFolderButton = False
             fldrBrowseDialog.SelectedPath = My.Computer.FileSystem.CombinePath(My.Application.Info.DirectoryPath, "..\..")

@@ -36,8 +36,6 @@ Namespace TORTERIO.CBox
         End Sub
         Public Sub New(ByRef Node As Windows.Forms.TreeNode, ByRef SourceTreeView As TORTERIO.TORTERIOTreeView)
 
-            Dim runWatch As Stopwatch = Nothing
-
             pNodeText = Node.Text
             pNodeFullPath = Node.FullPath
 
@@ -50,9 +48,9 @@ Namespace TORTERIO.CBox
             ' plain entry.
             If (Node.Tag IsNot Nothing) Then
                 If (TypeOf Node.Tag Is HMapDrawFunc) Then
-                    pNodeDrawFuncObj = CType(Node.Tag, HMapDrawFunc)
+                    pNodeDrawFuncObj = Node.Tag
                 ElseIf (TypeOf Node.Tag Is CBoxBase) Then
-                    pNodeDrawFuncObj = CType(Node.Tag, CBoxBase)
+                    pNodeDrawFuncObj = Node.Tag
                 Else
                 End If
             End If
@@ -157,9 +155,9 @@ Namespace TORTERIO.CBox
             End Get
             Set(ByVal value As Object)
                 If (TypeOf value Is HMapDrawFunc) Then
-                    pNodeDrawFuncObj = CType(value, HMapDrawFunc)
+                    pNodeDrawFuncObj = value
                 ElseIf (TypeOf value Is CBoxBase) Then
-                    pNodeDrawFuncObj = CType(value, CBoxBase)
+                    pNodeDrawFuncObj = value
                 Else
                     ' Nothing and any other type both throw.
                     Throw New Exception("Invalid DrawFunc-Object on/for Node")
@@ -523,7 +521,7 @@ Namespace TORTERIO.CBox
                             ' Buttons whose node has been removed from a tree are skipped. The
                             ' first button whose node has the same full path gives its index.
                             If (tn.TreeView IsNot Nothing) Then
-                                If (CType(ctl.Tag, TreeNode).FullPath = Item.NodeFullPath) Then
+                                If (tn.FullPath = Item.NodeFullPath) Then
                                     Item.NodeOnTsItem = ctlIndex
                                     Exit For
                                 End If
@@ -611,7 +609,7 @@ Namespace TORTERIO.CBox
                 Try
                     ' The configuration is built before the file is created, so an error while
                     ' building leaves no file.
-                    Dim DrawFuncConfig As DrawFuncNodeConfig = DrawFuncNodeConfig.getDrawFuncItemsFromLoadedItems(CType(TreeView.Nodes, TreeNodeCollection), TreeView, QCPanel)
+                    Dim DrawFuncConfig As DrawFuncNodeConfig = DrawFuncNodeConfig.getDrawFuncItemsFromLoadedItems(TreeView.Nodes, TreeView, QCPanel)
                     DrawFuncConfig.TemplateDrawing = TemplateDrawing
                     Dim FileSerializer As XmlSerializer = New XmlSerializer(GetType(DrawFuncNodeConfig))
 
@@ -650,8 +648,7 @@ Namespace TORTERIO.CBox
                             Try
                                 Dim FileSerializer As XmlSerializer = New XmlSerializer(GetType(DrawFuncNodeConfig))
                                 FStream = New System.IO.FileStream(FullFileName, IO.FileMode.Open, IO.FileAccess.Read)
-                                Dim DrawFuncConfig As DrawFuncNodeConfig = New DrawFuncNodeConfig()
-                                DrawFuncConfig = CType(FileSerializer.Deserialize(FStream), DrawFuncNodeConfig)
+                                Dim DrawFuncConfig As DrawFuncNodeConfig = CType(FileSerializer.Deserialize(FStream), DrawFuncNodeConfig)
                                 If (DrawFuncConfig IsNot Nothing) Then
                                     If (TreeView IsNot Nothing) Then
                                         EventTools.myFinalize()

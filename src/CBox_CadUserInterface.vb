@@ -81,8 +81,6 @@ Public Class CBox_CadUserInterface
     If Not Nodes Is Nothing AndAlso Nodes.Count > 0 Then
       ' All groups go into one tab titled "CBox".
       Dim tab As Bricscad.Windows.RibbonTab = getCreateRibbonTab("CBox", "CBox", deleteExistingContent)
-      Dim i As Integer = 0
-      Dim btnCount As Double = 0
       If Not tab Is Nothing Then
         For Each tn As TreeNode In Nodes
           ' Groups without children get no panel, and nodes directly under the ribbon root are
@@ -105,13 +103,11 @@ Public Class CBox_CadUserInterface
                   If Not mytag.UserDef_FunctionTreeIconImageLarge Is Nothing Then _
                     ImgLarge = New Bitmap(mytag.UserDef_FunctionTreeIconImageLarge, 32, 32)
                 End If
-                useLargeIcon = CType(tns.Tag, CBoxBase).UserDef_RibbonIconSizeLarge
+                useLargeIcon = mytag.UserDef_RibbonIconSizeLarge
               End If
               ' ImgFilenameSmall und ImgFilenameLarge bleiben leer, falls in UserDef_RibbonIconFilename kein Dateiname steht.
-              Dim myBaseButton As Bricscad.Windows.RibbonButton = getCreateRibbonButton(panel.Source, tns.Text, tns.Text, tns.FullPath, ImgSmall, ImgLarge, ImgFilenameSmall, ImgFilenameLarge, useLargeIcon)
-              btnCount += 1
+              getCreateRibbonButton(panel.Source, tns.Text, tns.Text, tns.FullPath, ImgSmall, ImgLarge, ImgFilenameSmall, ImgFilenameLarge, useLargeIcon)
             Next
-            i += 1
           End If
         Next
         ' Only switches the visible tab; the content is built either way.

@@ -1735,8 +1735,7 @@ Namespace TORTERIO.CBox
                                 wConfigReader = New IO.FileStream(wFileName, IO.FileMode.Open, IO.FileAccess.Read)
 
                                 ' Call the Deserialize method and cast to the object type.
-                                Dim DFCfg As New DrawFuncNodeConfig
-                                DFCfg = CType(mySerializer.Deserialize(wConfigReader), DrawFuncNodeConfig)
+                                Dim DFCfg As DrawFuncNodeConfig = CType(mySerializer.Deserialize(wConfigReader), DrawFuncNodeConfig)
 
                                 If Not DFCfg Is Nothing Then
 
@@ -1799,8 +1798,7 @@ Namespace TORTERIO.CBox
                                 Dim wConfigSerializer As New System.Xml.Serialization.XmlSerializer(GetType(HMapDrawFuncConfig))
                                 wConfigReader = New IO.FileStream(wFileName, IO.FileMode.Open, IO.FileAccess.Read)
 
-                                Dim HMAPFctCfg As New HMapDrawFuncConfig
-                                HMAPFctCfg = CType(wConfigSerializer.Deserialize(wConfigReader), HMapDrawFuncConfig)
+                                Dim HMAPFctCfg As HMapDrawFuncConfig = CType(wConfigSerializer.Deserialize(wConfigReader), HMapDrawFuncConfig)
 
                                 If (Not (HMAPFctCfg Is Nothing)) AndAlso
                                         (Not (HMAPFctCfg.FunctionsList Is Nothing)) AndAlso

@@ -705,8 +705,6 @@ Partial Public Class UC_CBoxMain
         For Each Item As TreeNode In TreeDrawFunctions.Nodes
             'first: process subitems
 
-            Dim tsp As TimeSpan = TimeSpan.Zero
-
             If Item.Nodes.Count > 0 Then
                 getLoadTime(Item, TimeType)
             End If

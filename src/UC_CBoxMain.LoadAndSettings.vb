@@ -232,15 +232,11 @@ Partial Public Class UC_CBoxMain
         My.Settings.PANMain_DetailsVisible = True
         My.Settings.Save()
 
-        Dim lCBoxPaletteSetSet As Boolean = False
-
     End Sub
     Private Sub PIC_ShowHideDetails_HIDE_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PIC_ShowHideDetails_HIDE.Click
         ' The width is recorded before the details panel collapses and again after it, keeping one
         ' width for each state.
         pPaletteSizeWithDetails = CBoxLoad.CBoxPaletteSet.Size.Width
-        Dim lSplContMainSplitterDistance As Integer = SPLCONT_DrawFuncMain.Panel2.Width
-        Dim lSplitterWidth As Integer = SPLCONT_DrawFuncDetails.SplitterWidth
 
         SPLCONT_DrawFuncMain.Panel2Collapsed = True
         TREE_DrawFunctions.EditModeEnable = False
@@ -250,7 +246,6 @@ Partial Public Class UC_CBoxMain
         My.Settings.PANMain_DetailsVisible = False
         My.Settings.Save()
 
-        Dim lCBoxPaletteSetSet As Boolean = False
         pPaletteSizeWithoutDetails = CBoxLoad.CBoxPaletteSet.Size.Width
 
     End Sub

@@ -174,9 +174,9 @@ Partial Public Class UC_CBoxMain
 
         ' The blank 16x16 icon is added under a fixed key, only once, so repeated calls do not add
         ' copies.
-        If Not TreeImgList2.Images.ContainsKey("TORTERIO_HMapEmptyIcon") Then
+        If Not TreeImgList2.Images.ContainsKey(HMapDrawFunc.pTreeNodeIconImg_EmptyKey) Then
             Dim pImage As Drawing.Image = New Drawing.Bitmap(16, 16)
-            TreeImgList2.Images.Add("TORTERIO_HMapEmptyIcon", pImage)
+            TreeImgList2.Images.Add(HMapDrawFunc.pTreeNodeIconImg_EmptyKey, pImage)
         End If
 
 

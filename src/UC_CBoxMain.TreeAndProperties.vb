@@ -123,8 +123,6 @@ Partial Public Class UC_CBoxMain
 
         If Me.PG_DrawFuncDetails.SelectedObject IsNot Nothing OrElse Me.PG_DrawFuncDetails.Tag IsNot Nothing Then
 
-            Dim prevWasDropRunning As Boolean = False
-
             Try
 
                 ' The panel takes no input while the drag or simulated drop runs. The Finally
@@ -256,7 +254,7 @@ Partial Public Class UC_CBoxMain
             If CntrlLib IsNot Nothing Then
                 ' Unsaved changes are flagged only when the enabled state really changes.
                 If CntrlLib.UserDef_FunctionEnabled <> Checked Then
-                    CType(Node.Tag, CBoxBase).UserDef_FunctionEnabled = Checked
+                    CntrlLib.UserDef_FunctionEnabled = Checked
                     ' The background color reflects the enabled state, so it is refreshed after
                     ' toggling.
                     Node.BackColor = CntrlLib.TreeNodeBackgroundColor
@@ -682,7 +680,7 @@ Partial Public Class UC_CBoxMain
     Private Sub FunctionFilter_NodeCopy(ByRef SourceNodes As TreeNodeCollection, ByRef DestNodes As TreeNodeCollection)
         For Each fnode2 As TreeNode In SourceNodes
             ' Clone copies the node together with its subtree.
-            Dim IndexNr As Integer = DestNodes.Add(CType(fnode2.Clone, TreeNode))
+            DestNodes.Add(CType(fnode2.Clone, TreeNode))
         Next
     End Sub
 
